@@ -5,4 +5,6 @@ cd "$(dirname "$0")"
 dotnet build tests/tests.vbproj -nologo -v q
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net452/xunit.console.exe"
 cd tests/bin/Debug/net48
+# The forms write their archive folders and registry under the home folder: give the tests a fresh one.
+export HOME="$(mktemp -d)"
 MONO_IOMAP=all mono "$runner" ELSALIN.Tests.dll -parallel none -noappdomain "$@"
