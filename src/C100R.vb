@@ -207,6 +207,20 @@ EXIT_PRD_TEST:
     Private m_100R As CDeviceJUST868
 
     ''' <summary>
+    ''' Creates the serial and radio interfaces, the device the TCs go through and the list of
+    ''' production TMs; TMs received on the serial interface reach onRXPacketHandler.
+    ''' </summary>
+    Public Sub New()
+        m_rs232 = New CRS232
+        m_rs232.connection = New CInterfaces(g_MODE_SUPERUSER, g_MODE_DEBUG, ELSALIN_globals.e_BRAND.TORLATRA.ToString, False)
+        m_wsl868 = New CSeCommons.CWSL868
+        m_wsl868.connection = New CInterfaces(g_MODE_SUPERUSER, g_MODE_DEBUG, ELSALIN_globals.e_BRAND.TORLATRA.ToString, False)
+        m_100R = New CDeviceJUST868()
+        m_ListOfTMProduction = New List(Of t_PRODUCTION_TEST_TM)
+        AddHandler m_rs232.connection.onRxDataPacket, AddressOf onRxDataPacketFunction_Marshal
+    End Sub
+
+    ''' <summary>
     ''' Shared between the caller and the receive handler. True means button TMs are being collected
     ''' into m_ListOfTMProduction.
     ''' </summary>

@@ -392,6 +392,7 @@ Partial Public Class CDeviceJUST868
         SINGLE_SENSOR = 1
         TWO_SENSOR = 2
         UNKNWON = 3
+        NOT_EVALUABLE = 4
     End Enum
 
     <Serializable()> _
@@ -399,6 +400,8 @@ Partial Public Class CDeviceJUST868
         USE_RADIO_ASSOCIATION = 0
         USE_RADIO_WAKEUP = 1
         AVOID_ACTION_TO_OPEN_LINK = 2
+        USE_PCI_WAKEUP = USE_RADIO_ASSOCIATION                  'the association branch of the install form
+        USE_SERIAL_NUMBER_TO_OPEN_LINK = USE_RADIO_ASSOCIATION  'the association branch of the read form
     End Enum
 
     Public Enum e_TC_5_5_Type As Byte
@@ -591,6 +594,10 @@ Partial Public Class CDeviceJUST868
         BATTERY = &H6
         FAILURE_MASK = &H7
         FAILURE_MASK_ON_DISPLAY = &H8
+        FAILURES = EVENTS
+        FAILURE_LOG = EVENTS
+        CONFIG_TABLE = CONFIG
+        MEASURE_TABLE = MEASURE
     End Enum
 
 

@@ -224,6 +224,9 @@ Partial Public Class CDeviceJUST868
         Dim u8RadioLQI As Byte
         Dim u8AppGlobalStatus As Byte
         Dim u16RevID As UInt16
+        Enum IO_REQ_TO_NOT_PROGRAMMED_AREA
+            SUCCESSFULLY_PRODUCTION_DATA_WRITTEN = 1
+        End Enum
     End Structure
 
     ''' <summary>

@@ -12,7 +12,7 @@ Partial Public Class CDeviceJUST868
 
 	'****** Console *******************************
 	'NOME: ConsoleMessage
-	Private Sub ConsoleMessage(ByVal message As String, ByVal boMsgBox As Boolean, ByVal onlyConsole As Boolean, ByRef lbl As System.Windows.Forms.Label, Optional ByVal boIsTMTCPacket As Boolean = False, Optional ByVal au8Payload As Byte() = Nothing)
+	Private Sub ConsoleMessage(ByVal message As String, ByVal boMsgBox As Boolean, Optional ByVal onlyConsole As Boolean = False, Optional ByRef lbl As System.Windows.Forms.Label = Nothing, Optional ByVal boIsTMTCPacket As Boolean = False, Optional ByVal au8Payload As Byte() = Nothing)
 		If IsNothing(lbl) = False Then
 			lbl.Visible = True
 			lbl.Text = message

@@ -9,6 +9,7 @@ Module ELSALIN_globals
     Public g_MODE_NonRiallineare As Boolean = False
     Enum e_BRAND
         TORLATRA = 1
+        SAVE_ENERGY = 2
 
     End Enum
     Public g__BRAND As e_BRAND = e_BRAND.TORLATRA

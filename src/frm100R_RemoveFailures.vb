@@ -1471,7 +1471,7 @@ Public Class frm100R_RemoveFailures
 
             iMeasure = &HFFFF
             For i = 0 To vListOf.Count - 1
-                If DateDiff(DateInterval.Day, vListOf(i).daValue.ToShortDateString, objData) = 0 Then
+                If DateDiff(DateInterval.Day, vListOf(i).daValue.Date, objData) = 0 Then
                     iMeasure = vListOf(i).Measure
                     boFindCalendar = True
                     Exit For
@@ -1750,7 +1750,7 @@ Public Class frm100R_RemoveFailures
                     Dim cntD As Integer = 0
                     Do
                         Dim oReadO As New CDeviceJUST868.t_JUST_READ_OUTPUT_ENTRY
-                        oReadO.daValue = DateAdd(DateInterval.Day, (-cntD) + 1, Me.dtpkrFrom.Value.ToShortDateString)
+                        oReadO.daValue = DateAdd(DateInterval.Day, (-cntD) + 1, Me.dtpkrFrom.Value.Date)
                         oReadO.Measure = oReadO.daValue.DayOfYear
 
                         Me.m_stDeviceInfoRead.stMisure.ListOfDailyMeasuresNotReAligned.Add(oReadO)

@@ -674,8 +674,8 @@ Partial Public Class frmJUST868_ManageInstall
     ''' The label is updated regardless.
     ''' </summary>
     Private Sub ConsoleMessage(ByVal message As String, _
-                               ByVal boMsgBox As Boolean, _
-                                ByRef lbl As Label, _
+                               Optional ByVal boMsgBox As Boolean = False, _
+                                Optional ByRef lbl As Label = Nothing, _
                                Optional ByVal boIsTMTCPacket As Boolean = False, _
                                Optional ByVal au8Payload() As Byte = Nothing)
 

@@ -16,8 +16,6 @@ Partial Public Class frmJUST868_ManageInstall
 #End Region
 
 #Region "properties"
-    Public Property SerialNumber As String
-    Public ReadOnly Property DeviceModel As String
 #End Region
 
 

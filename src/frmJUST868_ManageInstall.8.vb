@@ -23,6 +23,8 @@ Partial Public Class frmJUST868_ManageInstall
         LEAVE_SAME_VALUE  'Values are not changed, index is changed only if values overlaps
         FORCED            'Indices are set (currently are index of numerical array)
         CONVERTED         'Values are shown multiplied by the measure unit scale factor
+        NONE              'The display counter is not written
+        FORCE_TARGET_VALUE = FORCED 'The mode that shows the box whose value FORCED writes
     End Enum
 
 

@@ -9,7 +9,6 @@ Partial Public Class frmJUST868_ManageRead
     '' Form usata come Form principale
 
     '' Defines the default brand
-    Private m_Brand As CDevice.brand = CDevice.brand.SAVE_ENERGY
     '' Path della cartella di deposito delle letture
 
     '' Nome dell'applicazione: 
@@ -21,7 +20,6 @@ Partial Public Class frmJUST868_ManageRead
     '' Defines the current log file
 
     '' Oggetto JUST868 
-    Private m_oDeviceJUST868 As New CDeviceJUST868(Nothing)
     Private m_stDeviceInfoRead As New CDeviceJUST868.t_JUST868_INFO_READ
     '' Dati di configurazione
     '' Definisce se l'interfaccia che si deve usare per la connessione è predefinita da codice e non da registro
@@ -30,7 +28,6 @@ Partial Public Class frmJUST868_ManageRead
     '' Define if the internal message are hide
     '' Permette di capire se la lettura è stata fermata dall'utente!
     '' Legge solo il calendario visualizzato in questo momento
-    Public m_CalendarMeasures As New List(Of CDeviceJUST868.t_JUST_READ_OUTPUT_ENTRY)
     '' Definisce se si vuole leggere solo lo stato
 
     ''definizione dell'interfaccia di default
@@ -51,7 +48,6 @@ Partial Public Class frmJUST868_ManageRead
     '' Never allow just to corrupt the reading
 
     '' Definisce il tipo di errore
-    Private m_causeOfFailure As CDeviceJUST868.e_CauseOfReadFailure = CDeviceJUST868.e_CauseOfReadFailure.NO_ONE
 
 
     '' Definisce il valore di ritorno per la lettura qnd è andata male
@@ -640,7 +636,6 @@ Partial Public Class frmJUST868_ManageRead
 
 
     '' Marshal variable
-    Private WithEvents m_CInterface As CSeCommons.CInterfaces = New CInterfaces(g_MODE_SUPERUSER, g_MODE_DEBUG, e_BRAND.SAVE_ENERGY.ToString, False)
 
 
     '' Funzione di chiusura della Form

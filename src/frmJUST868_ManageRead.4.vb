@@ -130,7 +130,7 @@ Partial Public Class frmJUST868_ManageRead
     ''' <param name="boMsgBox"></param>
     ''' <param name="lbl"></param>
     ''' <remarks></remarks>
-    Private Sub ConsoleMessage(ByVal message As String, ByVal boMsgBox As Boolean, ByRef lbl As Label, _
+    Private Sub ConsoleMessage(ByVal message As String, Optional ByVal boMsgBox As Boolean = False, Optional ByRef lbl As Label = Nothing, _
                                Optional ByVal boIsTMTCPacket As Boolean = False, Optional ByVal au8Payload() As Byte = Nothing)
 
         If Not IsNothing(lbl) Then
