@@ -7,4 +7,5 @@ runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tool
 cd tests/bin/Debug/net48
 # The forms write their archive folders and registry under the home folder: give the tests a fresh one.
 export HOME="$(mktemp -d)"
+export ELSALIN_DEVICES="$PWD/devices.txt"
 MONO_IOMAP=all mono "$runner" ELSALIN.Tests.dll -parallel none -noappdomain "$@"

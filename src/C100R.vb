@@ -988,8 +988,8 @@ EXIT_PRD_TEST:
             oInternalStatus.m_u16BatteryCapacity = myDebugStatus.u16BatteryCapacity
             oInternalStatus.m_u8PORreg = myDebugStatus.u8PORreg
             oInternalStatus.m_u8StackPtrReg = myDebugStatus.u8StackPtrReg
-            ' Negated like the RSSI in GetDeviceReceivedLastRSSI: a reported 72 becomes -72.
-            oInternalStatus.m_RX_RSSI = -myDebugStatus.RX_RSSI
+            ' Already negated by the TM 5.8 parser, like the RSSI in GetDeviceReceivedLastRSSI: a reported 72 becomes -72.
+            oInternalStatus.m_RX_RSSI = myDebugStatus.RX_RSSI
             oInternalStatus.m_Measure1 = myDebugStatus.Measure1
         Else
             ErrorCode = CType(myErrCode, E_ERROR_CODE)
@@ -1074,7 +1074,7 @@ EXIT_PRD_TEST:
     End Function
 
     ''' <summary>
-    ''' The TC is sent as constructed; no field is set before the call.
+    ''' The TC is sent as constructed, with only its six LCD characters sized; CommandMode is not used.
     ''' </summary>
     Public Function GetSetICT_Test(ByVal interfaceType As T_INTERFACE_TYPE, ByVal CommandMode As Byte, ByRef Trad As Double, ByRef Tamb As Double, ByRef IBIT As Integer, ByRef CBIT As Integer, ByRef Vbatt As Integer, ByRef ButtonPressed As Boolean, _
                                                  ByRef TamperOpen As Boolean, ByRef Cfg1_High As Boolean, ByRef Cfg2_High As Boolean, ByRef ChipRevID As Integer, ByRef ErrorCode As E_ERROR_CODE) As Boolean
@@ -1089,6 +1089,7 @@ EXIT_PRD_TEST:
 
         'Modalità di impostazione del comando e della struttura usata come payload:
         'Non verificata impostazaione attivtà del MC@
+        ReDim d_stTC14.LCDchars(5)
 
         Dim stErrCode As CTMTC.e_TMTC_ERRORCODES
 

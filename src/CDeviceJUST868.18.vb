@@ -14,7 +14,7 @@ Partial Public Class CDeviceJUST868
         Try
             Dim u16StartAddress As UShort = &H6A 'Standard nominale Fuga 8
             Dim u16EndAddress As UShort = &HAE 'Standard nominale Fuga 8
-            ' The buffer is &HAE + 24 = 174 + 24 = 198 bytes. The fields below fill 169 of them
+            ' The buffer is &HAE + 24 = 174 + 24 = 198 bytes. The fields below fill 167 of them
             ' when the AES key is 16 bytes, and the tail stays &HFF.
             u16EndAddress = u16EndAddress + (12 * 2)
             Dim oUtils As New SEUTILS.CUtils()
@@ -155,7 +155,7 @@ Partial Public Class CDeviceJUST868
             ConvertUint16ToBytes(stConfigTable.u16MaskInvalidCBIT, au8Buffer(byOffset + 1), au8Buffer(byOffset))
             byOffset += 2
             'FREE
-            byOffset += 4
+            byOffset += 2
             'summer starting Date
             ConvertUint16ToBytes(stConfigTable.HEAT_stSum, au8Buffer(byOffset + 1), au8Buffer(byOffset))
             byOffset += 2
@@ -193,7 +193,7 @@ Partial Public Class CDeviceJUST868
                 ' A missing key is sent as 16 bytes of &HFF, the same as unused areas.
                 stConfigTable.GIUSTO_100N2.kau8_WMBUSAESKey = {&HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF}
             End If
-            ' The key bytes are copied from offset 153. A key longer than 45 bytes runs past index
+            ' The key bytes are copied from offset 151. A key longer than 47 bytes runs past index
             ' 197, and the exception sends the function to its catch branch, which returns False.
             For Each u8data As Byte In stConfigTable.GIUSTO_100N2.kau8_WMBUSAESKey
                 au8Buffer(byOffset) = u8data : byOffset += 1

@@ -568,7 +568,7 @@ Partial Public Class CDeviceJUST868
             Cursor.Current = Cursors.WaitCursor
             boResult = ReadConfiguration(stDeviceDescriptor, u16LastSpRx, u16LastNpRx, u16ConfigTableStartAddr, au8ConfigTable, ErrorCode)
 
-            Return True
+            Return boResult
 
         Catch ex As Exception
             g_CTraceLog.TraceException(ex, True)

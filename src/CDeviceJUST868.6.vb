@@ -149,6 +149,8 @@ Partial Public Class CDeviceJUST868
         If ((ReorderFailureList(stFailures, ListOfFailures)) <> True) Then
             Return False
         End If
+        ' ReorderFailureList gives the newest first; the windows below run from each failure to the next one in time.
+        ListOfFailures.Reverse()
 
         '4. Individuazione Stato chiavi
         For i As Integer = 0 To stInputMeasures.Count - 1
@@ -160,7 +162,7 @@ Partial Public Class CDeviceJUST868
                 ' Each failure opens a window from its calendar day to the day of the next
                 ' failure, both ends inclusive and compared at midnight. The last failure's window
                 ' ends at midnight of the following day. This pairing relies on ListOfFailures
-                ' keeping the order SortListOfFailures gives it.
+                ' being oldest first.
                 If ind = ListOfFailures.Count - 1 Then
                     misuraJUSTfailure2 = misuraJUSTfailure
                     misuraJUSTfailure2.daValue = New Date(misuraJUSTfailure.daValue.Year, misuraJUSTfailure.daValue.Month, misuraJUSTfailure.daValue.Day)

@@ -602,7 +602,7 @@ Partial Public Class CDeviceJUST868 : Inherits CDevice868
     Public Shared Function GetEntryDayFromReferenceTM53(ByVal u8Reference As Byte, ByRef Month As Integer, ByRef EntryDay As Integer) As Boolean
         Try
             ' On a rejected reference both outputs are set to -1 and False is returned.
-            If u8Reference < 100 Or Month > 124 Then
+            If u8Reference < 100 Or u8Reference > 123 Then
                 Month = -1
                 EntryDay = -1
                 Return False

@@ -787,6 +787,7 @@ Partial Class frm100R_RemoveFailures
         '
         Me.dtgMeasuresM.AccessibleDescription = Nothing
         Me.dtgMeasuresM.AccessibleName = Nothing
+        Me.dtgMeasuresM.AllowUserToAddRows = False
         Me.dtgMeasuresM.AllowUserToResizeColumns = False
         Me.dtgMeasuresM.AllowUserToResizeRows = False
         resources.ApplyResources(Me.dtgMeasuresM, "dtgMeasuresM")
@@ -801,6 +802,7 @@ Partial Class frm100R_RemoveFailures
         '
         Me.dtgMeasuresD.AccessibleDescription = Nothing
         Me.dtgMeasuresD.AccessibleName = Nothing
+        Me.dtgMeasuresD.AllowUserToAddRows = False
         Me.dtgMeasuresD.AllowUserToResizeColumns = False
         Me.dtgMeasuresD.AllowUserToResizeRows = False
         resources.ApplyResources(Me.dtgMeasuresD, "dtgMeasuresD")

@@ -1146,7 +1146,7 @@ Public Class frm100R_RemoveFailures
             Dim fw_ver As String = m_stDeviceInfoRead.stDeviceDescriptor.FW_Ver.ToString & "." & m_stDeviceInfoRead.stDeviceDescriptor.FW_Rev.ToString & "." & m_stDeviceInfoRead.stDeviceDescriptor.FW_Pacth.ToString & " (" & m_stDeviceInfoRead.stDeviceDescriptor.BoardVersion.ToString & ")"
             If Not Me.m_BackupMeasuresMode Then
                 '21062014 - Comando eseguibile su firmware ver 0.7.12
-                If m_stDeviceInfoRead.stDeviceDescriptor.FW_Ver <= 0 And m_stDeviceInfoRead.stDeviceDescriptor.FW_Rev <= 7 And m_stDeviceInfoRead.stDeviceDescriptor.FW_Pacth < 12 Then
+                If m_stDeviceInfoRead.stDeviceDescriptor.FW_Ver <= 0 And (m_stDeviceInfoRead.stDeviceDescriptor.FW_Rev < 7 Or (m_stDeviceInfoRead.stDeviceDescriptor.FW_Rev = 7 And m_stDeviceInfoRead.stDeviceDescriptor.FW_Pacth < 12)) Then
                     MessageBox.Show("Questo comando non è utilizzabile per dispositivi con firmware: " & fw_ver & vbCrLf & "Il comando è attivo solo sui dispositivi 100R con firmware 0.7.12 e successivi", "Comando Non Supportato", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Me.m_CauseOfParametrizationFailure = CDeviceJUST868.e_CauseOfParametrizationFailure.FUNCTION_NOT_SUPPORTED
                     boStatus = False

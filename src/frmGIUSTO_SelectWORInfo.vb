@@ -105,24 +105,28 @@ Public Class frmGIUSTO_SelectWORInfo
             MessageBox.Show("Invalid NodeID")
             DialogResult = Windows.Forms.DialogResult.Cancel
             Close()
+            Exit Sub
         End If
 
         If Not CUtils.ConvertStringToByteValue(txtPanID.Text, m_PAnID) Then
             MessageBox.Show("Invalid PanID Value", ErrMsg)
             DialogResult = Windows.Forms.DialogResult.Cancel
             Close()
+            Exit Sub
         End If
 
         If Not CUtils.ConvertStringToByteValue(txtCH.Text, m_Ch) Then
             MessageBox.Show("Invalid Channel Value", ErrMsg)
             DialogResult = Windows.Forms.DialogResult.Cancel
             Close()
+            Exit Sub
         End If
 
         If Not CUtils.ConvertString2NodeId(txtMyAddr.Text, m_MyAddr) Then
             MessageBox.Show("Invalid MyAddr Value", ErrMsg)
             DialogResult = Windows.Forms.DialogResult.Cancel
             Close()
+            Exit Sub
         End If
 
         DialogResult = Windows.Forms.DialogResult.OK

@@ -366,7 +366,7 @@ Partial Public Class frmJUST868_ManageInstall
             ' Each set builds a new interface and hooks its events. The trace configuration
             ' applied in Load goes only to the instance present at that time, so set this before
             ' the form loads.
-            m_CInterface = New CInterfaces(g_MODE_SUPERUSER, g_MODE_DEBUG, e_BRAND.SAVE_ENERGY.ToString, value)
+            m_CInterface = New ObriNix.CInterfaces(g_MODE_SUPERUSER, g_MODE_DEBUG, e_BRAND.SAVE_ENERGY.ToString, value)
             AddHandler m_CInterface.onRxDataPacket, AddressOf onRxDataPacketFunction_Marshal
             AddHandler m_CInterface.ExecutedNewTC, AddressOf OnEventsRefreshReadProgressBar
 

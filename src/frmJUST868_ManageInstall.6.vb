@@ -729,6 +729,7 @@ Partial Public Class frmJUST868_ManageInstall
 
               ConsoleMessage(MLString.ml_string(1347, "Leggi lo stato del Dispositivo...OK!"), False, lblStatus)
 
+              stDeviceInstallInfo.stStatusBefore.boPreset = True
               stDeviceInstallInfo.stStatusBefore.downloadDate = Now()
               stDeviceInstallInfo.stStatusBefore.au8Buffer = au8TMPayLoad
 

@@ -548,7 +548,7 @@ Partial Public Class frmJUST868_ManageInstall
 
 					Dim Kc1 As Single
 					If Not CUtils.ConvertStringToFloat(Me.txtRadiator_Kc1.Text, Kc1) Then
-                        ConsoleMessage(MLString.ml_string(1271, "Exp non è un valore valido"), True, lblStatus)
+                        ConsoleMessage(MLString.ml_string(1273, "Kc1 non è un numero"), True, lblStatus)
 						boRetVal = False
 						Return boRetVal
 					End If

@@ -416,6 +416,7 @@ Partial Public Class frmJUST868_ManageRead
 
                 Next ctr
                 stDeviceInfoRead.stFailure.stFailures = listFailure
+                stDeviceInfoRead.stFailure.boPresent = stDeviceInfoRead.stFailureNotReAligned.boPresent
 
             End If
 

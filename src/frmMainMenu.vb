@@ -77,9 +77,22 @@ Public Class frmMainMenu
     End Sub
 
     Private Sub btnFactoryRestore_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnFactoryRestore.Click
+        '' The minimal panel hides the wake-up fields: the wake-up data come from the radio dialog
+        Dim r As New frmRadioConfig
+        If r.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then Return
         Dim f As frmJUST868_ManageInstall = NewManageInstall(CDevice.brand.GIUSTO)
         f.ForceFactoryRestore = True
         f.ShowMinimalPannel = True
+        If r.WakeupMode = CDevice868.e_TC_WAKEUP_FROM_WOR_TYPE.BY_NODE_ADDRESS Then
+            f.rdbWORuseNodeID.Checked = True
+            f.DeviceNodeID = r.NID
+        Else
+            f.SerialNumber = r.SerialNumber
+        End If
+        f.Radio_Pan = r.Pan
+        f.Radio_Channel = r.Channel
+        f.BuildingPassword = r.DevicePassword
+        If r.UseFactoryRestorePassword Then f.UseFactoryRestorePassword = True
         f.ShowDialog(Me)
     End Sub
 

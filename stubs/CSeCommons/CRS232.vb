@@ -11,6 +11,8 @@ Namespace CSeCommons
         Public Function OpenConnetion(entry As CInterfaces.t_PORT_LIST_ENTRY, flag As Boolean) As Boolean
             If connection Is Nothing Then connection = New CInterfaces(False, False, String.Empty, False)
             If entry.InterfaceType = CInterfaces.t_INTERFACE_PORT.NONE Then entry.InterfaceType = CInterfaces.t_INTERFACE_PORT.COMM_USB
+            ' No port named: the wired link the stand-in offers.
+            If String.IsNullOrEmpty(entry.Number) Then entry.Number = DeviceHost.CDeviceHost.Instance.Ports.Find(Function(x) Not x.IsRadio)?.Name
             Return connection.Execute_OpenConnection(entry, flag, flag)
         End Function
 

@@ -11,6 +11,8 @@ Namespace CSeCommons
         Public Function OpenConnetion(entry As CInterfaces.t_PORT_LIST_ENTRY) As Boolean
             If connection Is Nothing Then connection = New CInterfaces(False, False, String.Empty, False)
             If entry.InterfaceType = CInterfaces.t_INTERFACE_PORT.NONE Then entry.InterfaceType = CInterfaces.t_INTERFACE_PORT.WSL_868
+            ' No port named: the radio dongle the stand-in offers.
+            If String.IsNullOrEmpty(entry.Number) Then entry.Number = DeviceHost.CDeviceHost.Instance.Ports.Find(Function(x) x.IsRadio)?.Name
             Return connection.Execute_OpenConnection(entry, True, True)
         End Function
 

@@ -233,6 +233,11 @@ Namespace DeviceHost
                     If m_Awake IsNot Nothing AndAlso Not m_Awake.ForcedSleep AndAlso (dest = WOKEN_NODE_ID OrElse dest = m_Awake.NodeId) Then
                         d = m_Awake
                     End If
+                    ' Else a device whose radio a production test switched on, on the dongle's PAN and channel.
+                    For Each x As CSimDevice In m_Devices
+                        If d Is Nothing AndAlso x.RadioOn AndAlso Not x.ForcedSleep AndAlso x.PanId = m_Dongles(port).PanId AndAlso
+                           x.Channel = m_Dongles(port).Channel AndAlso (dest = WOKEN_NODE_ID OrElse dest = x.NodeId) Then d = x
+                    Next
                 End If
                 If d Is Nothing Then Return Nothing
                 Dim tm As Byte() = d.Execute(tcFrame)

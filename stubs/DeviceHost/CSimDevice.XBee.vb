@@ -29,6 +29,7 @@ Namespace DeviceHost
                     ' [A5, 0] measures, [A5, 1] config table; acknowledged with TM 0x11.
                     If p.Length < 2 OrElse p(0) <> &HA5 OrElse p(1) > 1 Then Return Frame(TM_NACK, tc, Nothing)
                     Erase19(p)
+                    If p(1) = 1 Then AppState = 2                 ' this family's MODE_UNPROGRAMMED
                     Return Frame(TM_ACK, tc, Nothing)
                 Case &H51
                     Return Frame(&H51, tc, XBeeStatus())
@@ -56,6 +57,7 @@ Namespace DeviceHost
                     Return Frame(TM_ACK, tc, Nothing)
                 Case &HD1
                     If Not WriteMemory(p) Then Return Frame(TM_NACK, tc, Nothing)
+                    If AppState = 2 AndAlso Not ConfigIsBlank() Then AppState = 4 ' programmed again: MODE_OPERATIVE
                     Return Frame(TM_ACK, tc, Nothing)
                 Case &HD2
                     If p.Length < 3 Then Return Frame(TM_NACK, tc, Nothing)
@@ -93,7 +95,7 @@ Namespace DeviceHost
             Dim dayCount As Integer = If(yesterday = &HFFFF OrElse yesterday > Counter, 0, Counter - yesterday)
             PutU16(b, dayCount)
             PutU16(b, 0)
-            b.Add(0)                                          ' reserved
+            b.Add(VbattRaw)                                   ' battery voltage, 16 mV steps (the report's Vbat)
             b.Add(IoByte)
             PutU16(b, IBIT)
             ' Family, model, type in this order (CDeviceJUST.vb reads 50, 51, 52).

@@ -100,6 +100,8 @@ Namespace DeviceHost
         Public ForceTmOnButton As Boolean
         Public ForcedSleep As Boolean
         Public ProductionHold As Boolean
+        ' Radio switched on by TC 1.13: the device answers the dongle on its PAN and channel without a wake-up.
+        Public RadioOn As Boolean
 
         Public Sub New()
             For i As Integer = 0 To MEMORY_SIZE - 1
@@ -530,9 +532,14 @@ Namespace DeviceHost
             b.Add(r)
             Dim month As Integer = (r - 100) \ 2 + 1
             Dim half As Integer = (r - 100) Mod 2
+            ' The calendar is cleared at the period change: days before the last change day are empty.
+            Dim eopDay, eopMonth As Integer
+            Dim eop As Date
+            GetEndPeriodDayMonth(eopDay, eopMonth)
+            If Not MostRecent(eopMonth, eopDay, eop) Then eop = Date.MinValue
             For j As Integer = 0 To 16 - half - 1
                 Dim d As Date
-                If MostRecent(month, half * 16 + 1 + j, d) Then PutU16(b, Lookup(Daily, d)) Else PutU16(b, &HFFFF)
+                If MostRecent(month, half * 16 + 1 + j, d) AndAlso d >= eop Then PutU16(b, Lookup(Daily, d)) Else PutU16(b, &HFFFF)
             Next
             Return b
         End Function
@@ -699,6 +706,7 @@ Namespace DeviceHost
                 FactoryWritten = True
             End If
             ForceTmOnButton = (p(25) <> 0)
+            RadioOn = (p(22) <> 0)
             If p(22) <> 0 Then
                 NodeId = U16(p, 23) : PanId = p(26) : Channel = p(27)
             End If
