@@ -31,8 +31,15 @@ Public Class frmMainMenu
         Return f
     End Function
 
+    '' A form closed after ShowDialog is not disposed: dispose it here, once its pending messages are handled
+    Private Sub ShowAndDispose(ByVal f As Form)
+        f.ShowDialog(Me)
+        Application.DoEvents()
+        f.Dispose()
+    End Sub
+
     Private Sub btnRead_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRead.Click, btnReadConto.Click
-        NewManageRead(If(sender Is btnReadConto, CDevice.brand.CONTO, CDevice.brand.GIUSTO)).ShowDialog(Me)
+        ShowAndDispose(NewManageRead(If(sender Is btnReadConto, CDevice.brand.CONTO, CDevice.brand.GIUSTO)))
     End Sub
 
     Private Sub btnOpenRead_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOpenRead.Click
@@ -57,7 +64,7 @@ Public Class frmMainMenu
         f.BuildingPassword = d.GetBuildingPasword
         f.ExecuteAutomaticRead = True
         f.ExecuteMultipleReading = True
-        f.ShowDialog(Me)
+        ShowAndDispose(f)
         Dim read As New List(Of String)
         If f.GetReadingDict IsNot Nothing Then read.AddRange(f.GetReadingDict.Keys)
         MessageBox.Show("Letture riuscite: " & read.Count & "/" & d.GetListSerialNumber.Count & vbNewLine & String.Join(vbNewLine, read), btnBatchRead.Text)
@@ -67,13 +74,13 @@ Public Class frmMainMenu
         Dim f As frmJUST868_ManageInstall = NewManageInstall(If(sender Is btnInstallConto, CDevice.brand.SAVE_ENERGY, CDevice.brand.GIUSTO))
         f.AllowEdit = True
         f.AllowShowArchive = True
-        f.ShowDialog(Me)
+        ShowAndDispose(f)
     End Sub
 
     Private Sub btnConsumption_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnConsumption.Click
         Dim f As frmJUST868_ManageInstall = NewManageInstall(CDevice.brand.GIUSTO)
         f.OnlyDonwloadConsumption = True
-        f.ShowDialog(Me)
+        ShowAndDispose(f)
     End Sub
 
     Private Sub btnFactoryRestore_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnFactoryRestore.Click
@@ -93,13 +100,13 @@ Public Class frmMainMenu
         f.Radio_Channel = r.Channel
         f.BuildingPassword = r.DevicePassword
         If r.UseFactoryRestorePassword Then f.UseFactoryRestorePassword = True
-        f.ShowDialog(Me)
+        ShowAndDispose(f)
     End Sub
 
     Private Sub btn100R_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn100RClear.Click, btn100RRestore.Click
         Dim f As New frm100R_RemoveFailures(Me)
         f.BackupMeasuresMode = (sender Is btn100RRestore)
-        f.ShowDialog(Me)
+        ShowAndDispose(f)
     End Sub
 
     Private Sub btnRadioRead_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRadioRead.Click
@@ -116,7 +123,7 @@ Public Class frmMainMenu
         f.Radio_Channel = r.Channel
         f.BuildingPassword = r.DevicePassword
         f.ExecuteAutomaticRead = True
-        f.ShowDialog(Me)
+        ShowAndDispose(f)
     End Sub
 
     Private Sub btnRadioInstall_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRadioInstall.Click
@@ -132,15 +139,15 @@ Public Class frmMainMenu
         f.Radio_Pan = w.u8Na
         f.Radio_Channel = w.u8Ch
         f.Radio_BaseID = w.u16MyAddr
-        f.ShowDialog(Me)
+        ShowAndDispose(f)
     End Sub
 
     Private Sub btnErrorCodes_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnErrorCodes.Click
-        Call New dlgErrorCode().ShowDialog(Me)
+        ShowAndDispose(New dlgErrorCode())
     End Sub
 
     Private Sub btnWalkByFloor_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnWalkByFloor.Click
-        Call New frmGIUSTO_WalkByFloor().ShowDialog(Me)
+        ShowAndDispose(New frmGIUSTO_WalkByFloor())
     End Sub
 
     Private Sub btnSupported_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSupported.Click

@@ -6,9 +6,9 @@ Imports CSeCommons
 Public Class ConnectionAndDialogsTests
     Implements IDisposable
 
-    ' The forms a test met. Mono makes the active form the owner of each message box, and finalizing an undisposed
-    ' owned form lays out its (already finalized) owner on the finalizer thread, which ends the process: the
-    ' ownerships are undone here, on the test's thread.
+    ' The forms a test met. Close does not dispose a form shown modally, and under Mono the finalizer of an
+    ' undisposed form (or of its tool-strip combo, or of a message box it owns) can lay out controls whose fonts are
+    ' already finalized, which ends the process. So each test disposes them, owned message boxes first.
     Private ReadOnly m_Forms As New List(Of Form)
 
     Private Function Keep(f As Form) As Form
@@ -17,13 +17,14 @@ Public Class ConnectionAndDialogsTests
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f In m_Forms
+        For Each f In Enumerable.Reverse(m_Forms)
             If f.IsDisposed Then Continue For
             For Each owned In f.OwnedForms
-                owned.Owner = Nothing
+                owned.Dispose()
             Next
-            f.Owner = Nothing
+            f.Dispose()
         Next
+        Application.DoEvents()
     End Sub
 
     Private Shared Sub LoadStandIn()
@@ -53,11 +54,14 @@ Public Class ConnectionAndDialogsTests
         f.BeginInvoke(a)
     End Sub
 
-    ' Closes f from its own message loop once ready() holds (a run started in Load has ended) and no message box is open.
+    ' Closes f from its own message loop once ready() holds (a run started in Load has ended) and no message box
+    ' opened since is still open.
     Private Shared Sub CloseWhen(f As Form, ready As Func(Of Boolean))
+        Dim before = Application.OpenForms.Cast(Of Form).ToList()
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
-                               If Not ready() OrElse Application.OpenForms.Cast(Of Form).Any(Function(o) o IsNot f AndAlso o.Modal AndAlso o.Visible AndAlso Not o.InvokeRequired) Then Return
+                               If Not ready() OrElse Application.OpenForms.Cast(Of Form).Any(
+                                   Function(o) Not before.Contains(o) AndAlso o.Modal AndAlso o.Visible AndAlso Not o.InvokeRequired) Then Return
                                t.Stop()
                                t.Dispose()
                                f.Close()

@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 ''' <summary>
 ''' While alive, answers every modal dialog that opens on the test's thread: a message box gets the
 ''' button that Reply names for its text (default: the first button), any other dialog goes to OnDialog
-''' (default: closed with OK). Each message box text is kept in Messages.
+''' (default: closed with OK). Each message box text is kept in Messages; the dialogs are disposed with it.
 ''' </summary>
 Public Class DialogAnswerer
     Implements IDisposable
@@ -13,6 +13,7 @@ Public Class DialogAnswerer
     Public Reply As Func(Of String, String) = Function(text) Nothing
     Public OnDialog As Action(Of Form) = Sub(f) f.DialogResult = DialogResult.OK
     Private ReadOnly m_Skip As New HashSet(Of Form)
+    Private ReadOnly m_Met As New List(Of Form)
     Private ReadOnly m_Timer As New Timer With {.Interval = 30}
 
     Public Sub New()
@@ -38,6 +39,7 @@ Public Class DialogAnswerer
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If m_Skip.Contains(f) OrElse Not f.Modal OrElse Not f.Visible Then Continue For
             Dim field = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            m_Met.Add(f)
             If field Is Nothing Then
                 m_Skip.Add(f)
                 OnDialog(f)
@@ -56,5 +58,10 @@ Public Class DialogAnswerer
     Public Sub Dispose() Implements IDisposable.Dispose
         m_Timer.Stop()
         m_Timer.Dispose()
+        ' A dialog closed after ShowDialog is not disposed, and Mono's finalizer cannot dispose it safely.
+        Application.DoEvents()
+        For Each f In m_Met
+            f.Dispose()
+        Next
     End Sub
 End Class
