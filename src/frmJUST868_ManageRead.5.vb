@@ -128,6 +128,7 @@ Partial Public Class frmJUST868_ManageRead
                 End If
 
                 boResult = False
+                buttExecute.Enabled = True
                 Return False
             End If
             boResult = True

@@ -170,16 +170,19 @@ Public Class ReadTests
     Public Sub Job1_wrong_password_or_unknown_serial_fails_and_saves_nothing()
         LoadStandIn()
         Using d As New DialogAnswerer
+            Dim f = NewReadForm(d)
             For Each attempt In {({"00012345", "ZZZZ"}), ({"00099999", "A1B2"})}
                 d.Messages.Clear()
-                Dim f = NewReadForm(d)
                 ReadByWakeUp(f, attempt(0), &HA5, 1, attempt(1))
                 Assert.False(f.GetrReadStatus)
                 Assert.Equal({"Radio Wakeup from Serial Number don't find the device"}, d.Messages.ToArray())
                 Assert.Equal("Lettura Invalida", f.lblLastReadValue.Text)
                 Assert.Empty(ReadFiles(f, attempt(0)))
-                f.Close()
             Next
+            ' the button invites a new read, and with the right data it succeeds
+            ReadByWakeUp(f, "00012345", &HA5, 1, "A1B2")
+            Assert.True(f.GetrReadStatus, d.AllText)
+            f.Close()
         End Using
     End Sub
 

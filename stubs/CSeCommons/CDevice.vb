@@ -116,6 +116,16 @@ Namespace CSeCommons
         ''' <summary>Communication object used by the device classes.</summary>
         Protected m_CInterface As CInterfaces
 
+        ''' <summary>The communication object the TCs go through.</summary>
+        Public Property SetCurrentInterface As CInterfaces
+            Get
+                Return m_CInterface
+            End Get
+            Set(value As CInterfaces)
+                m_CInterface = value
+            End Set
+        End Property
+
         Public Sub New()
         End Sub
 

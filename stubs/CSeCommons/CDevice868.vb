@@ -35,16 +35,6 @@ Namespace CSeCommons
             MyBase.New()
         End Sub
 
-        ''' <summary>The communication object the TCs go through.</summary>
-        Public Property SetCurrentInterface As CInterfaces
-            Get
-                Return m_CInterface
-            End Get
-            Set(value As CInterfaces)
-                m_CInterface = value
-            End Set
-        End Property
-
 #Region "Radio parameter checks"
 
         ''' <summary>Radio channel of the 868 MHz band: 0 to 9.</summary>
