@@ -1,5 +1,5 @@
 #!/usr/bin/env bash
-# Builds src, stubs and tests, then runs the xunit tests under Mono (needs DISPLAY for the forms).
+# Builds src, stubs and tests, then runs the xunit tests under Mono (needs DISPLAY for the forms, and faketime).
 set -euo pipefail
 cd "$(dirname "$0")"
 dotnet build tests/tests.vbproj -nologo -v q
@@ -8,4 +8,5 @@ cd tests/bin/Debug/net48
 # The forms write their archive folders and registry under the home folder: give the tests a fresh one.
 export HOME="$(mktemp -d)"
 export ELSALIN_DEVICES="$PWD/devices.txt"
-MONO_IOMAP=all mono "$runner" ELSALIN.Tests.dll -parallel none -noappdomain "$@"
+# The example devices' clocks and histories are fixed at 2026-12-15: the tests run at that date.
+MONO_IOMAP=all faketime -f "@2026-12-15 16:30:00" mono "$runner" ELSALIN.Tests.dll -parallel none -noappdomain "$@"
