@@ -350,6 +350,8 @@ Partial Public Class frmJUST868_ManageInstall
         End If
         m_stopByUser = False
         Me.m_boInstallationStatus = GIUSTO_StartInstall()
+        ' Also after a refused panel check, the next click starts a new installation
+        buttExecute.Tag = "Start"
       Else
         buttExecute.Tag = "Start"
         Me.m_boInstallationStatus = False

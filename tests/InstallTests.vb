@@ -247,6 +247,8 @@ Public Class InstallTests
                 Assert.Equal(1, d.Messages.Count)
                 ' The execution date is stamped just before the device is contacted.
                 Assert.Equal(Date.MinValue, f.AllInstallationInfo.daExecutionDate)
+                ' the next click starts an installation again, not a stop
+                Assert.Equal("Start", f.buttExecute.Tag.ToString)
                 f.Close()
             End Using
         Next
