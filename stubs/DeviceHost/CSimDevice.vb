@@ -1,6 +1,6 @@
 ' Stand-in for the device hardware, not a replacement of any product: one heat-cost allocator as the stand-in plays it.
 ' It keeps the state loaded from the data file, changes it as the TCs ask, and answers each TC with the TM frame whose
-' payload the program's own parsers decode (offsets per /work/shared/protocol.md table B, checked against src/).
+' payload the program's own parsers decode (offsets as the parsers in src/ read them).
 Imports System.Collections.Generic
 
 Namespace DeviceHost
