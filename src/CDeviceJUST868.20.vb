@@ -433,7 +433,7 @@ Partial Public Class CDeviceJUST868
                         ConsoleMessage(MLString.ml_string(3454, "Esegui reset Finale...OK!"), m_boHideInternalMessages = False)
                         '=================================================
                         stJUST868InfoRead.boReadWasOk = True
-                        ConsoleMessage(MLString.ml_string(1396, "Lettura Completata con successo"), m_boHideInternalMessages)
+                        ConsoleMessage(MLString.ml_string(1396, "Lettura Completata con successo"), m_boHideInternalMessages = False)
 
                         ' Realignment runs only after a successful reset and before the interface
                         ' is closed. On every failure path the record keeps only the not-realigned

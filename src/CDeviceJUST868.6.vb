@@ -99,7 +99,7 @@ Partial Public Class CDeviceJUST868
 
         Try
             '1. Converte in Byte[]
-            ConvertProductionTestTC2ByteArray(TCBuffer, stProductTest)
+            If Not ConvertProductionTestTC2ByteArray(TCBuffer, stProductTest) Then Return False
 
             '2. Invia comando
             TMTCretVal = m_CInterface.SendTCWaitTM(m_CInterface.m_stChannel, CTMTC.TM_TYPE, TCBuffer, TMBuffer, txt, 0, True, 0, 0)

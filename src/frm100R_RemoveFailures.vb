@@ -1338,6 +1338,8 @@ Public Class frm100R_RemoveFailures
                         End If
                         i = i + 1
                     Loop
+                    ' the last block, partly filled (its unused slots stay 0xFFFF)
+                    If Not IsNothing(clsDataPeriodI_montly) Then lstDailyMontlyExt.Add(clsDataPeriodI_montly)
 
                     Me.pgbDownloadStatus.Maximum = Me.pgbDownloadStatus.Maximum + lstDailyMeasExt.Count + lstDailyMontlyExt.Count
                     For zarg = lstDailyMeasExt.Count - 1 To 0 Step -1

@@ -1003,6 +1003,9 @@ Partial Public Class frmJUST868_ManageInstall
 
                 lblProgress.Text = (CInt(prgProgress.Value / prgProgress.Maximum * 100)).ToString & " %"
 
+                m_CauseOfParametrizationFailure = CDeviceJUST868.e_CauseOfParametrizationFailure.ONLY_DOWNLOAD_MEASURE_OK
+                stDeviceInstallInfo.CauseOfParametrizationFailure = m_CauseOfParametrizationFailure
+                stDeviceInstallInfo.boInstallationResult = True
                 ConsoleMessage(MLString.ml_string(1357, "Salvataggio File..."), False, lblStatus)
                 If FileSave(stDeviceInstallInfo) = True Then
                   'File saved
@@ -1016,8 +1019,6 @@ Partial Public Class frmJUST868_ManageInstall
                   ConsoleMessage(MLString.ml_string(1355, "Salvataggio File...FAILED!"), False, lblStatus)
                 End If
                 ConsoleMessage("Lettura Consumi Completata con successo", Not HideInternalMessages, lblStatus)
-                m_CauseOfParametrizationFailure = CDeviceJUST868.e_CauseOfParametrizationFailure.ONLY_DOWNLOAD_MEASURE_OK
-                stDeviceInstallInfo.boInstallationResult = True
                 ExecuteInstallation_Actions = m_boInstallationStatus
               End If
 
@@ -1093,6 +1094,9 @@ Partial Public Class frmJUST868_ManageInstall
                       End If
 
 
+                      m_CauseOfParametrizationFailure = CDeviceJUST868.e_CauseOfParametrizationFailure.RESTORE_TO_FACTORY_OK
+                      stDeviceInstallInfo.CauseOfParametrizationFailure = m_CauseOfParametrizationFailure
+                      stDeviceInstallInfo.boInstallationResult = True
                       ConsoleMessage(MLString.ml_string(1357, "Salvataggio File..."), False, lblStatus)
                       If FileSave(stDeviceInstallInfo) = True Then
                         'File saved
@@ -1112,8 +1116,6 @@ Partial Public Class frmJUST868_ManageInstall
                         Application.DoEvents()
                       End If
 
-                      m_CauseOfParametrizationFailure = CDeviceJUST868.e_CauseOfParametrizationFailure.RESTORE_TO_FACTORY_OK
-                      stDeviceInstallInfo.boInstallationResult = True
                       ExecuteInstallation_Actions = m_boInstallationStatus
 
                     End If
@@ -1408,6 +1410,11 @@ Partial Public Class frmJUST868_ManageInstall
                         m_CInterface.WSL868_IncrementCounter(0)
                       End If
 
+                      ' Success cause for the full write path; the factory-restore and
+                      ' consumption-only paths set their own causes.
+                      m_CauseOfParametrizationFailure = CDeviceJUST868.e_CauseOfParametrizationFailure.PARAMETRIZZAZIONE_OK
+                      stDeviceInstallInfo.CauseOfParametrizationFailure = m_CauseOfParametrizationFailure
+                      stDeviceInstallInfo.boInstallationResult = True
                       ConsoleMessage(MLString.ml_string(1357, "Salvataggio File..."), False, lblStatus)
                       ' The save result is only logged; the installation still counts as
                       ' successful.
@@ -1431,10 +1438,6 @@ Partial Public Class frmJUST868_ManageInstall
                       End If
 
 
-                      ' Success cause for the full write path; the factory-restore and
-                      ' consumption-only paths set their own causes.
-                      m_CauseOfParametrizationFailure = CDeviceJUST868.e_CauseOfParametrizationFailure.PARAMETRIZZAZIONE_OK
-                      stDeviceInstallInfo.boInstallationResult = True
 
                       ExecuteInstallation_Actions = m_boInstallationStatus
 

@@ -59,6 +59,7 @@ Partial Public Class frmJUST868_ManageRead
             ' The status dialog runs on its own thread, because the reading below blocks this
             ' thread until the device answers or gives up.
             Dim StateReadingThread As New Threading.Thread(AddressOf StateReading)
+            m_StopReadingThreadActive = True
             StateReadingThread.Start()
 
             ' Lets pending window messages run so that the form and the status dialog can paint
@@ -102,8 +103,6 @@ Partial Public Class frmJUST868_ManageRead
 
                 ' lettura interrotta
             Else
-                m_StopReadingThreadActive = False
-                StateReadingThread.Abort()
                 MessageBox.Show(MLString.ml_string(1002, "Lettura interrotta"))
                 If CloseAfterAction Then
                     Application.DoEvents()
@@ -112,9 +111,14 @@ Partial Public Class frmJUST868_ManageRead
                 End If
             End If
 
-            StateReadingThread.Abort()
-            ' Join waits until the aborted status thread has actually ended. Only then does the
-            ' next device create its own status dialog and thread.
+            ' The status thread ends its loop and its dialog closes on its own thread (aborting a thread
+            ' that runs a dialog breaks the windowing under Mono). Join waits until it has ended; only
+            ' then does the next device create its own status dialog and thread.
+            Do Until statusReading.IsHandleCreated
+                Thread.Sleep(10)
+            Loop
+            m_StopReadingThreadActive = False
+            statusReading.Invoke(New MethodInvoker(AddressOf statusReading.Close))
             StateReadingThread.Join()
 
         Next
@@ -505,6 +509,8 @@ Partial Public Class frmJUST868_ManageRead
             ' pulisce vista misure 06.10.11
             ClearPannelReadMisure()
             '**************
+            ' each read starts from an empty record: nothing of the previous device is kept
+            m_stDeviceInfoRead = New CDeviceJUST868.t_JUST868_INFO_READ
 
             ' make sure current target is closed 
             boReturnValue = m_CInterface.Execute_CloseConnection(True, False)

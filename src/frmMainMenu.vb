@@ -64,6 +64,10 @@ Public Class frmMainMenu
         f.BuildingPassword = d.GetBuildingPasword
         f.ExecuteAutomaticRead = True
         f.ExecuteMultipleReading = True
+        '' Load hides the form for the batch; changing these in Load makes Mono rebuild the window and run Load again
+        f.ShowInTaskbar = False
+        f.Opacity = 0
+        f.MaximizeBox = False
         ShowAndDispose(f)
         Dim read As New List(Of String)
         If f.GetReadingDict IsNot Nothing Then read.AddRange(f.GetReadingDict.Keys)

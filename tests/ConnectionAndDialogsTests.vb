@@ -164,6 +164,7 @@ Public Class ConnectionAndDialogsTests
         LoadStandIn()
         Using d As New DialogAnswerer
             Dim menu = ShowMenu(d)
+            Dim serial As String = "00012346"
             Dim nodeId As String = "0x30G5"
             Dim install As frmJUST868_ManageInstall = Nothing
             d.OnDialog = Sub(f)
@@ -171,8 +172,13 @@ Public Class ConnectionAndDialogsTests
                              Dim w = TryCast(f, frmGIUSTO_SelectWORInfo)
                              If w IsNot Nothing Then
                                  Later(f, Sub()
-                                              w.rdbWORuseNodeID.PerformClick()
-                                              w.txtWORNodeID.Text = nodeId
+                                              If serial IsNot Nothing Then
+                                                  w.rdbWORuseSerial.PerformClick()
+                                                  w.txtWORSerialNumber.Text = serial
+                                              Else
+                                                  w.rdbWORuseNodeID.PerformClick()
+                                                  w.txtWORNodeID.Text = nodeId
+                                              End If
                                               w.txtPanID.Text = "0xA5"
                                               w.txtCH.Text = "1"
                                               w.txtMyAddr.Text = "0x0510"
@@ -186,6 +192,13 @@ Public Class ConnectionAndDialogsTests
                                           End Sub)
                              End If
                          End Sub
+            ' serial-number mode: the hidden node box holds a valid value
+            menu.btnRadioInstall.PerformClick()
+            Assert.Equal("00012346", install.SerialNumber.Trim)
+            Assert.DoesNotContain("Invalid NodeID", d.Messages)
+            install = Nothing
+            serial = Nothing
+            d.Messages.Clear()
             menu.btnRadioInstall.PerformClick()
             Assert.Equal("Invalid NodeID", d.Messages.Single)
             Assert.Null(install)

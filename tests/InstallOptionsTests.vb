@@ -61,6 +61,8 @@ Public Class InstallOptionsTests
             Assert.Equal(272US, inst.stStatusBefore.stStatusJUST868.u16CurrentConsumption)
             Assert.Equal(2.5F, inst.stConfigurationBefore.stConfig.Kc2)
             Assert.Equal(1.0F, inst.stInputInfo.Kc2)
+            Assert.True(inst.boInstallationResult)
+            Assert.Equal(CDeviceJUST868.e_CauseOfParametrizationFailure.ONLY_DOWNLOAD_MEASURE_OK, inst.CauseOfParametrizationFailure)
             f.Close()
             f.Dispose()
         End Using

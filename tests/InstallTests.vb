@@ -111,6 +111,15 @@ Public Class InstallTests
             Where(Function(x) Not m_Before.ContainsKey(x) OrElse IO.File.GetLastWriteTimeUtc(x) <> m_Before(x)).ToArray
     End Function
 
+    ' The saved record (.gInst) holds the result and its cause.
+    Private Shared Sub AssertSavedResult(file As String, cause As CDeviceJUST868.e_CauseOfParametrizationFailure)
+        Using s = IO.File.OpenRead(file)
+            Dim saved = CType(New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Deserialize(s), CDeviceJUST868.t_JUST868_INSTALLATION)
+            Assert.True(saved.boInstallationResult)
+            Assert.Equal(cause, saved.CauseOfParametrizationFailure)
+        End Using
+    End Sub
+
     ' Runs the installation as the operator does and returns the form (shown, not yet closed).
     Private Shared Function RunInstall(d As DialogAnswerer, port As Integer, serial As String, password As String,
                                        Optional setup As Action(Of frmJUST868_ManageInstall) = Nothing) As frmJUST868_ManageInstall
@@ -134,7 +143,7 @@ Public Class InstallTests
             Assert.Equal(CDeviceJUST868.e_CauseOfParametrizationFailure.PARAMETRIZZAZIONE_OK, f.CauseOfParametrizationFailure)
             Assert.True(f.AllInstallationInfo.stConfigurationVerify.boPreset)
             Assert.Equal(CDeviceJUST868.e_OPERATIVE_MODES.UNPARAMETRIZED, f.DeviceStateBeforeInstall)
-            Assert.Single(SavedFiles(f, "00050001"))
+            AssertSavedResult(SavedFiles(f, "00050001").Single, CDeviceJUST868.e_CauseOfParametrizationFailure.PARAMETRIZZAZIONE_OK)
             f.Close()
         End Using
 
@@ -273,7 +282,7 @@ Public Class InstallTests
             Assert.Equal(CDeviceJUST868.e_CauseOfParametrizationFailure.RESTORE_TO_FACTORY_OK, f.CauseOfParametrizationFailure)
             Assert.Equal(CDeviceJUST868.e_OPERATIVE_MODES.OPERATIVE, f.DeviceStateBeforeInstall)
             Assert.False(f.AllInstallationInfo.stConfigurationWritten.boPreset)
-            Assert.Single(SavedFiles(f, "00012345"))
+            AssertSavedResult(SavedFiles(f, "00012345").Single, CDeviceJUST868.e_CauseOfParametrizationFailure.RESTORE_TO_FACTORY_OK)
             f.Close()
         End Using
         Assert.Equal(0, asked)

@@ -237,6 +237,22 @@ Public Class ProductionTests
         Return dev
     End Function
 
+    ' A production TC whose LCD text has not 6 characters is not sent: the factory data it carries are not written.
+    <Fact>
+    Public Sub Production_TC_with_a_wrong_LCD_text_is_refused_and_not_sent()
+        Dim dev As CDeviceJUST868 = WiredDevice()
+        Dim tc As New t_PRODUCTION_TEST_TC With {.boWriteFactoryTable = True, .SerialNumber = "00069999", .LCDchars = New e_LCD_CHAR_MAP(4) {}}
+        Dim tm As t_PRODUCTION_TEST_TM, err As CSeCommons.CTMTC.e_TMTC_ERRORCODES
+        Using d As New DialogAnswerer
+            Assert.False(dev.TC_1_14_ProductionTest(tc, err, tm))
+            Assert.Equal({"Invalid Number of LCD Chars"}, d.Messages.ToArray)
+        End Using
+        Dim desc As CSeCommons.CDevice.t_PRODUCT_DESCRIPTOR = Nothing, ts As SEUTILS.t_TIMESTAMP
+        Assert.True(dev.TC_1_3_DeviceDescriptor(desc, err, ts))
+        Assert.Equal(WIRED_SN, desc.SerialNumber.Trim)
+        dev.SetCurrentInterface.CloseConnection()
+    End Sub
+
     <Fact>
     Public Sub SaveReadToFile_writes_the_read_and_its_report()
         FreshStandIn()

@@ -88,6 +88,13 @@ Public Class ReadTests
             Assert.Contains("Serial Number = 00012345", txt)
             Assert.Contains("Last Period Consumption = 968", txt)
             Assert.Contains("|0x0010|", txt)
+
+            ' A repeat read in the same form starts from an empty record: the 100N 00020001 has no failures
+            d.Messages.Clear()
+            ReadByWakeUp(f, "00020001", &HA5, 1, "7788")
+            Assert.Equal({"Lettura Completata con successo"}, d.Messages.ToArray)
+            Assert.False(f.pcbFailurePresent.Visible)
+            Assert.DoesNotContain("|0x0010|", IO.File.ReadAllText(ReadFiles(f, "00020001").Single(Function(x) x.EndsWith(".txt"))))
             f.Close()
         End Using
     End Sub
@@ -186,32 +193,45 @@ Public Class ReadTests
         End Using
     End Sub
 
+    ''' <summary>Batch read from the menu of these devices with PAN 0xA5, channel 1 and password A1B2; returns the read form.</summary>
+    Private Shared Function BatchRead(d As DialogAnswerer, menu As frmMainMenu, ParamArray serials() As String) As frmJUST868_ManageRead
+        Dim read As frmJUST868_ManageRead = Nothing
+        d.OnDialog = Sub(v)
+                         If TypeOf v Is dlgDevicesList Then
+                             Dim l = DirectCast(v, dlgDevicesList)
+                             For Each sn In serials
+                                 l.deviceTable.Rows.Add(sn)
+                             Next
+                             l.buildingPassword.Text = "A1B2"
+                             l.panId.Text = "0xA5"
+                             l.chId.Text = "1"
+                             l.OK.PerformClick()
+                         ElseIf TypeOf v Is frmJUST868_ManageRead Then
+                             read = DirectCast(v, frmJUST868_ManageRead)
+                         End If
+                         ' the progress window (dlgStateReading, own thread) is left to the batch
+                     End Sub
+        menu.btnBatchRead.PerformClick()
+        Application.DoEvents()
+        Return read
+    End Function
+
     <Fact>
-    Public Sub Job2_batch_read_from_the_devices_list_keeps_both_daily_histories()
+    Public Sub Job2_batch_read_from_the_devices_list_reads_each_device_once_and_keeps_the_daily_histories()
         LoadStandIn()
         Using d As New DialogAnswerer
             Dim menu As New frmMainMenu
             d.Ignore(menu)
             menu.Show()
-            Dim read As frmJUST868_ManageRead = Nothing
-            d.OnDialog = Sub(v)
-                             If TypeOf v Is dlgDevicesList Then
-                                 ' 00012346 has no password, so A1B2 wakes both
-                                 Dim l = DirectCast(v, dlgDevicesList)
-                                 l.deviceTable.Rows.Add("00012345")
-                                 l.deviceTable.Rows.Add("00012346")
-                                 l.buildingPassword.Text = "A1B2"
-                                 l.panId.Text = "0xA5"
-                                 l.chId.Text = "1"
-                                 l.OK.PerformClick()
-                             ElseIf TypeOf v Is frmJUST868_ManageRead Then
-                                 read = DirectCast(v, frmJUST868_ManageRead)
-                             End If
-                             ' the progress window (dlgStateReading, own thread) is left to the batch
-                         End Sub
-            menu.btnBatchRead.PerformClick()
+            ' Each read form raises the session counter in its constructor and in Load: Load runs once
+            Dim session = CInt(Val(SEUTILS.CRegistry.GetValue(SEUTILS.CRegistry.ERegistry.CURRENT_READ_SESSION)))
+            ' 00012346 and 00030001 have no password, so A1B2 wakes all three
+            Dim read = BatchRead(d, menu, "00012345", "00012346", "00030001")
 
-            Assert.Contains("Letture riuscite: 2/2" & vbNewLine & "00012345" & vbNewLine & "00012346", d.Messages)
+            Assert.Equal(session + 2, CInt(Val(SEUTILS.CRegistry.GetValue(SEUTILS.CRegistry.ERegistry.CURRENT_READ_SESSION))))
+            ' the batch hides the single read's boxes: only the final one
+            Assert.Equal({"Letture riuscite: 3/3" & vbNewLine & "00012345" & vbNewLine & "00012346" & vbNewLine & "00030001"}, d.Messages.ToArray)
+            Assert.True(menu.Visible AndAlso Not menu.IsDisposed)
             Dim dict = read.GetReadingDict
             Dim s = Date.Today.Subtract(New Date(2026, 12, 15))
             ' [daily] 2026-11-17 = 130 and 2026-12-14 = 266 for both; period change 31/5
@@ -223,6 +243,22 @@ Public Class ReadTests
             Next
             ' only 00012345 keeps 18 months (TC 5.7): [daily] 2025-10-01 = 2
             Assert.Equal(2, MeasureOn(dict("00012345").daylimeasure, New Date(2025, 10, 1).Add(s)))
+            menu.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Batch_read_goes_on_after_a_device_that_refuses_the_password()
+        LoadStandIn()
+        Using d As New DialogAnswerer
+            Dim menu As New frmMainMenu
+            d.Ignore(menu)
+            menu.Show()
+            ' 00020001 has the password 7788
+            BatchRead(d, menu, "00012345", "00020001", "00012346")
+
+            Assert.Equal({"Radio Wakeup from Serial Number don't find the device", "Lettura interrotta", "Letture riuscite: 2/3" & vbNewLine & "00012345" & vbNewLine & "00012346"}, d.Messages.ToArray)
+            Assert.True(menu.Visible AndAlso Not menu.IsDisposed)
             menu.Close()
         End Using
     End Sub
