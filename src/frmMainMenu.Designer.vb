@@ -38,7 +38,17 @@ Partial Class frmMainMenu
         Me.btnErrorCodes = New System.Windows.Forms.Button
         Me.btnWalkByFloor = New System.Windows.Forms.Button
         Me.btnSupported = New System.Windows.Forms.Button
+        Me.grpDevices = New System.Windows.Forms.GroupBox
+        Me.lblAwakeningHH = New System.Windows.Forms.Label
+        Me.nudAwakeningHH = New System.Windows.Forms.NumericUpDown
+        Me.lblSleepyHH = New System.Windows.Forms.Label
+        Me.nudSleepyHH = New System.Windows.Forms.NumericUpDown
+        Me.lblNumAwakeningDDs = New System.Windows.Forms.Label
+        Me.nudNumAwakeningDDs = New System.Windows.Forms.NumericUpDown
+        Me.lblSleepyDD = New System.Windows.Forms.Label
+        Me.nudSleepyDD = New System.Windows.Forms.NumericUpDown
         Me.flpButtons.SuspendLayout()
+        Me.grpDevices.SuspendLayout()
         Me.SuspendLayout()
         '
         'flpButtons
@@ -60,6 +70,7 @@ Partial Class frmMainMenu
         Me.flpButtons.Controls.Add(Me.btnErrorCodes)
         Me.flpButtons.Controls.Add(Me.btnWalkByFloor)
         Me.flpButtons.Controls.Add(Me.btnSupported)
+        Me.flpButtons.Controls.Add(Me.grpDevices)
         Me.flpButtons.FlowDirection = System.Windows.Forms.FlowDirection.TopDown
         Me.flpButtons.Location = New System.Drawing.Point(9, 9)
         Me.flpButtons.Name = "flpButtons"
@@ -186,6 +197,82 @@ Partial Class frmMainMenu
         Me.btnSupported.Text = "Dispositivi supportati"
         Me.btnSupported.UseVisualStyleBackColor = True
         '
+        'grpDevices
+        '
+        Me.grpDevices.Controls.Add(Me.lblAwakeningHH)
+        Me.grpDevices.Controls.Add(Me.nudAwakeningHH)
+        Me.grpDevices.Controls.Add(Me.lblSleepyHH)
+        Me.grpDevices.Controls.Add(Me.nudSleepyHH)
+        Me.grpDevices.Controls.Add(Me.lblNumAwakeningDDs)
+        Me.grpDevices.Controls.Add(Me.nudNumAwakeningDDs)
+        Me.grpDevices.Controls.Add(Me.lblSleepyDD)
+        Me.grpDevices.Controls.Add(Me.nudSleepyDD)
+        Me.grpDevices.Name = "grpDevices"
+        Me.grpDevices.Size = New System.Drawing.Size(300, 126)
+        Me.grpDevices.TabIndex = 15
+        Me.grpDevices.TabStop = False
+        Me.grpDevices.Text = "Dispositivi"
+        '
+        'lblAwakeningHH
+        '
+        Me.lblAwakeningHH.AutoSize = True
+        Me.lblAwakeningHH.Location = New System.Drawing.Point(8, 22)
+        Me.lblAwakeningHH.Name = "lblAwakeningHH"
+        Me.lblAwakeningHH.Text = "Ora di risveglio (HH)"
+        '
+        'nudAwakeningHH
+        '
+        Me.nudAwakeningHH.Location = New System.Drawing.Point(220, 20)
+        Me.nudAwakeningHH.Maximum = New Decimal(New Integer() {23, 0, 0, 0})
+        Me.nudAwakeningHH.Name = "nudAwakeningHH"
+        Me.nudAwakeningHH.Size = New System.Drawing.Size(70, 20)
+        Me.nudAwakeningHH.TabIndex = 0
+        '
+        'lblSleepyHH
+        '
+        Me.lblSleepyHH.AutoSize = True
+        Me.lblSleepyHH.Location = New System.Drawing.Point(8, 48)
+        Me.lblSleepyHH.Name = "lblSleepyHH"
+        Me.lblSleepyHH.Text = "Ora di sospensione (HH)"
+        '
+        'nudSleepyHH
+        '
+        Me.nudSleepyHH.Location = New System.Drawing.Point(220, 46)
+        Me.nudSleepyHH.Maximum = New Decimal(New Integer() {23, 0, 0, 0})
+        Me.nudSleepyHH.Name = "nudSleepyHH"
+        Me.nudSleepyHH.Size = New System.Drawing.Size(70, 20)
+        Me.nudSleepyHH.TabIndex = 1
+        '
+        'lblNumAwakeningDDs
+        '
+        Me.lblNumAwakeningDDs.AutoSize = True
+        Me.lblNumAwakeningDDs.Location = New System.Drawing.Point(8, 74)
+        Me.lblNumAwakeningDDs.Name = "lblNumAwakeningDDs"
+        Me.lblNumAwakeningDDs.Text = "Giorni tra i risvegli"
+        '
+        'nudNumAwakeningDDs
+        '
+        Me.nudNumAwakeningDDs.Location = New System.Drawing.Point(220, 72)
+        Me.nudNumAwakeningDDs.Maximum = New Decimal(New Integer() {31, 0, 0, 0})
+        Me.nudNumAwakeningDDs.Name = "nudNumAwakeningDDs"
+        Me.nudNumAwakeningDDs.Size = New System.Drawing.Size(70, 20)
+        Me.nudNumAwakeningDDs.TabIndex = 2
+        '
+        'lblSleepyDD
+        '
+        Me.lblSleepyDD.AutoSize = True
+        Me.lblSleepyDD.Location = New System.Drawing.Point(8, 100)
+        Me.lblSleepyDD.Name = "lblSleepyDD"
+        Me.lblSleepyDD.Text = "Giorno di sospensione (DD)"
+        '
+        'nudSleepyDD
+        '
+        Me.nudSleepyDD.Location = New System.Drawing.Point(220, 98)
+        Me.nudSleepyDD.Maximum = New Decimal(New Integer() {31, 0, 0, 0})
+        Me.nudSleepyDD.Name = "nudSleepyDD"
+        Me.nudSleepyDD.Size = New System.Drawing.Size(70, 20)
+        Me.nudSleepyDD.TabIndex = 3
+        '
         'frmMainMenu
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
@@ -199,6 +286,8 @@ Partial Class frmMainMenu
         Me.Padding = New System.Windows.Forms.Padding(9)
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "ELSALIN"
+        Me.grpDevices.ResumeLayout(False)
+        Me.grpDevices.PerformLayout()
         Me.flpButtons.ResumeLayout(False)
         Me.ResumeLayout(False)
         Me.PerformLayout()
@@ -220,5 +309,14 @@ Partial Class frmMainMenu
     Friend WithEvents btnErrorCodes As System.Windows.Forms.Button
     Friend WithEvents btnWalkByFloor As System.Windows.Forms.Button
     Friend WithEvents btnSupported As System.Windows.Forms.Button
+    Friend WithEvents grpDevices As System.Windows.Forms.GroupBox
+    Friend WithEvents lblAwakeningHH As System.Windows.Forms.Label
+    Friend WithEvents nudAwakeningHH As System.Windows.Forms.NumericUpDown
+    Friend WithEvents lblSleepyHH As System.Windows.Forms.Label
+    Friend WithEvents nudSleepyHH As System.Windows.Forms.NumericUpDown
+    Friend WithEvents lblNumAwakeningDDs As System.Windows.Forms.Label
+    Friend WithEvents nudNumAwakeningDDs As System.Windows.Forms.NumericUpDown
+    Friend WithEvents lblSleepyDD As System.Windows.Forms.Label
+    Friend WithEvents nudSleepyDD As System.Windows.Forms.NumericUpDown
 
 End Class

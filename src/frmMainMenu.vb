@@ -12,8 +12,7 @@ Public Class frmMainMenu
     Private ReadOnly m_Debug As Boolean = ELSALIN_globals.g_MODE_DEBUG
 
     Private Sub frmMainMenu_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        '' Factory restore only for the super user, measure restore also in debug
-        btnFactoryRestore.Visible = m_SuperUser
+        '' Measure restore only for the super user, or in debug
         btn100RRestore.Visible = m_SuperUser Or m_Debug
     End Sub
 
@@ -21,13 +20,21 @@ Public Class frmMainMenu
         Dim f As New frmJUST868_ManageRead(Me, m_SuperUser, m_Debug, False, brand)
         ' The constructor does not create the read folder; the setter does.
         f.DefaultDataFolder = f.DefaultDataFolder
+        f.AllowShowLog = True
         Return f
     End Function
 
     Private Function NewManageInstall(ByVal brand As CDevice.brand) As frmJUST868_ManageInstall
         Dim f As New frmJUST868_ManageInstall(Me, m_SuperUser, m_Debug, brand)
         ' Load fills the panel from InstallationInfo, so it must be set before showing.
-        f.InstallationInfo = f.NewInstallInfo
+        Dim info As CDeviceJUST868.t_JUST868_CONFIG_INFO = f.NewInstallInfo
+        '' Awakening configuration of the power-save allocators, from the group "Dispositivi" (0 = not set)
+        info.uAwakeningHH = CByte(nudAwakeningHH.Value)
+        info.uSleepyHH = CByte(nudSleepyHH.Value)
+        info.uNumAwakeningDDs = CByte(nudNumAwakeningDDs.Value)
+        info.uSleepyDD = CByte(nudSleepyDD.Value)
+        f.InstallationInfo = info
+        f.AllowShowLog = True
         Return f
     End Function
 
@@ -85,6 +92,11 @@ Public Class frmMainMenu
         Dim f As frmJUST868_ManageInstall = NewManageInstall(CDevice.brand.GIUSTO)
         f.OnlyDonwloadConsumption = True
         ShowAndDispose(f)
+        '' The form leaves the consumption read to its caller
+        If f.GetInstallationStatus Then
+            MessageBox.Show("Consumo al " & f.PreParamRequestConsumptionDate.ToShortDateString & ": " & f.PreParamRequestConsumptionValue & " (rettificato " & f.PreParamRequestConsumptionValue_Retified & ")" & vbNewLine & _
+                            "Consumo attuale: " & f.PreParamActualConsumptionValue & " (rettificato " & f.PreParamActualConsumptionValue_Retified & ")", btnConsumption.Text)
+        End If
     End Sub
 
     Private Sub btnFactoryRestore_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnFactoryRestore.Click
@@ -110,6 +122,7 @@ Public Class frmMainMenu
     Private Sub btn100R_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn100RClear.Click, btn100RRestore.Click
         Dim f As New frm100R_RemoveFailures(Me)
         f.BackupMeasuresMode = (sender Is btn100RRestore)
+        f.AllowShowLog = True
         ShowAndDispose(f)
     End Sub
 

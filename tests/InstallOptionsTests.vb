@@ -35,27 +35,34 @@ Public Class InstallOptionsTests
     End Function
 
     ' Job 12: the menu's "consumption only" button; the operator asks for the consumption of 10 days ago. The panel keeps
-    ' the default factors (Kq60 1000, Kc2 1), so the readings are rescaled from the device's factors to those.
+    ' the default factors (Kq60 1000, Kc2 1), so the readings are rescaled from the device's factors to those; the menu
+    ' shows them when the form closes.
     <Fact>
     Public Sub Consumption_only_reads_requested_and_current_consumption_rescaled_and_saves_them()
         Using d As New DialogAnswerer
-            Dim f As frmJUST868_ManageInstall = NewInstallForm()
-            f.OnlyDonwloadConsumption = True
-            d.Ignore(f)
-            f.Show()
-            FillWakeUp(f, "00012346", "")
-            f.dtpReadQueryDay.Checked = True
-            f.dtpReadQueryDay.Value = Now.AddDays(-10)
-            f.buttExecute.PerformClick()
+            Dim menu As New frmMainMenu
+            d.Ignore(menu)
+            menu.Show()
+            Dim f As frmJUST868_ManageInstall = Nothing
+            d.OnDialog = Sub(x)
+                             f = DirectCast(x, frmJUST868_ManageInstall)
+                             x.BeginInvoke(Sub()
+                                               FillWakeUp(f, "00012346", "")
+                                               f.dtpReadQueryDay.Checked = True
+                                               f.dtpReadQueryDay.Value = Now.AddDays(-10)
+                                               f.buttExecute.PerformClick()
+                                               f.Close()
+                                           End Sub)
+                         End Sub
+            menu.btnConsumption.PerformClick()
 
             Assert.Equal(CDeviceJUST868.e_CauseOfParametrizationFailure.ONLY_DOWNLOAD_MEASURE_OK, f.CauseOfParametrizationFailure)
             Assert.Contains("Lettura Consumi Completata con successo", d.AllText)
             ' devices.txt, 00012346: clock 2026-12-15, so 10 days ago is 2026-12-05, the 5th value of the 2026-12-01 row;
-            ' display counter 272; configuration Kq60 1000, Kc2 2.5: factor (1000 / 1000) * (1 / 2.5) = 0.4
-            Assert.Equal(212US, f.PreParamRequestConsumptionValue)
-            Assert.Equal(272US, f.PreParamActualConsumptionValue)
-            Assert.Equal(85US, f.PreParamRequestConsumptionValue_Retified)     ' 84.8
-            Assert.Equal(109US, f.PreParamActualConsumptionValue_Retified)     ' 108.8
+            ' display counter 272; configuration Kq60 1000, Kc2 2.5: factor (1000 / 1000) * (1 / 2.5) = 0.4,
+            ' rectified 84.8 and 108.8
+            Assert.Equal("Consumo al " & Now.AddDays(-10).ToShortDateString & ": 212 (rettificato 85)" & vbNewLine &
+                         "Consumo attuale: 272 (rettificato 109)", d.Messages.Last)
             Dim inst As CDeviceJUST868.t_JUST868_INSTALLATION = LoadInstallFile(f.DefaultDataFolder, "00012346")
             Assert.Equal(212US, inst.stMeasureBefore.stDailyConsumptions.Daily(4))
             Assert.Equal(272US, inst.stStatusBefore.stStatusJUST868.u16CurrentConsumption)
@@ -63,8 +70,7 @@ Public Class InstallOptionsTests
             Assert.Equal(1.0F, inst.stInputInfo.Kc2)
             Assert.True(inst.boInstallationResult)
             Assert.Equal(CDeviceJUST868.e_CauseOfParametrizationFailure.ONLY_DOWNLOAD_MEASURE_OK, inst.CauseOfParametrizationFailure)
-            f.Close()
-            f.Dispose()
+            menu.Close()
         End Using
     End Sub
 

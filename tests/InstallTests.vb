@@ -165,6 +165,40 @@ Public Class InstallTests
         Assert.True(r.Config.boActivateTamperProtection)
         Assert.Equal(CDeviceJUST868.e_OPERATIVE_MODES.OPERATIVE, r.State)
     End Sub
+    ' Job 10 from the menu for a power-save 100R (00012345, FW 0.10.5): with the group "Dispositivi" left at 0 the form
+    ' refuses it; with an awakening configuration it installs it, and a later read shows that configuration.
+    <Fact>
+    Public Sub Menu_installs_a_power_save_100R_with_the_awakening_configuration_of_its_Dispositivi_group()
+        Using d As New DialogAnswerer
+            Dim menu As New frmMainMenu
+            d.Ignore(menu)
+            menu.Show()
+            Dim f As frmJUST868_ManageInstall = Nothing
+            d.OnDialog = Sub(x)
+                             f = DirectCast(x, frmJUST868_ManageInstall)
+                             x.BeginInvoke(Sub()
+                                               FillWakeUp(f, 0, "00012345", "A1B2")
+                                               f.buttExecute.PerformClick()
+                                               f.Close()
+                                           End Sub)
+                         End Sub
+            menu.btnInstall.PerformClick()
+            Assert.Equal(CDeviceJUST868.e_CauseOfParametrizationFailure.MISSING_AWAKENING_COMFIG, f.CauseOfParametrizationFailure)
+
+            menu.nudAwakeningHH.Value = 6
+            menu.nudSleepyHH.Value = 22
+            menu.nudNumAwakeningDDs.Value = 5
+            menu.nudSleepyDD.Value = 28
+            menu.btnInstall.PerformClick()
+            Assert.True(f.GetInstallationStatus, d.AllText)
+            menu.Close()
+        End Using
+
+        ' the device holds 6 << 18 | 22 << 12 | 5 << 6 | 28 = 0x19615C: 0x19 at 53, 0x5C 0x61 at 126-127 of its table
+        Dim r As New CReadBack(0, "00012345", "A1B2")
+        Assert.Equal({&H19, &H5C, &H61}, {53, 126, 127}.Select(Function(i) CInt(r.Table(r.ConfigStart + i))).ToArray)
+    End Sub
+
     ' Job 10, the two other ways to reach the device: the wired link (no wake-up, no tamper check) and the radio
     ' association (the device whose button is pressed: 00040001, PAN 0xB2 CH 3, moved to the written PAN 0xA5 CH 1).
     <Fact>
