@@ -122,9 +122,11 @@ Public Class ProductionTests
         Dim t As Date
         Assert.True(c.GetDeviceDescriptor(RS.WSL868, desc, t, err))
         Assert.Equal(WIRED_SN, desc.SerialNumber.Trim)
+        Assert.Equal(-70.0, c.LastRSSIValue)   ' that TM came by radio: rssi 70 (default) in dBm
 
         ' TM on button press, collected while the wired link stays open
         Assert.True(c.ForceToSendTMwhenButtonIsPressed(RS.RS232, err, True))
+        Assert.Equal(0.0, c.LastRSSIValue)     ' none on the wired link
         Assert.True(c.WaitTMfromButton)
         DeviceHost.CDeviceHost.Instance.PressButton(WIRED_SN)
         Dim tms As List(Of t_PRODUCTION_TEST_TM) = c.GetTMRxFromButtonPressed(True)

@@ -144,7 +144,11 @@ Public Class RemoveFailuresTests
         Dim ci As CInterfaces = Connect("COM3", "00012345", &HA5, 1, "A1B2")
         Dim days = {0, 3, 4}.SelectMany(Function(i) ReadMeasures(ci, CDeviceJUST868.e_TC_5_7_Reading_Type.DAILY, i)).Where(Function(m) m.Measure <> &HFFFF).ToList
         Dim months = ReadMeasures(ci, CDeviceJUST868.e_TC_5_7_Reading_Type.MONTLY, 0)
+        ' the oldest values of the series, in its last, partly filled block: month ends 04-07/2022 and end of period 31/05/2022
+        Dim oldest = ReadMeasures(ci, CDeviceJUST868.e_TC_5_7_Reading_Type.MONTLY, 48).Where(Function(m) m.daValue >= New Date(2022, 4, 1) AndAlso m.daValue < New Date(2022, 8, 1) AndAlso m.Measure <> &HFFFF).ToList
         ci.CloseConnection()
+        Assert.Equal(5, oldest.Count)
+        Assert.All(oldest, Sub(m) Assert.Equal(m.daValue.DayOfYear, CInt(m.Measure)))
         Assert.Equal(15 + 14 + 16, days.Count)
         Assert.All(days, Sub(m) Assert.Equal(m.daValue.DayOfYear, CInt(m.Measure)))
         Assert.Equal(New Date(2026, 11, 30), months.First(Function(m) m.Origin = CDeviceJUST868.e_MEASURE_ORIGIN.MONTHLY_CALENDAR).daValue)
@@ -202,7 +206,10 @@ Public Class RemoveFailuresTests
         Dim ci As CInterfaces = Connect("COM4", Nothing, 0, 0, "")
         Dim days = {0, 3, 4}.SelectMany(Function(i) ReadMeasures(ci, CDeviceJUST868.e_TC_5_7_Reading_Type.DAILY, i)).Where(Function(m) m.Measure <> &HFFFF).ToList
         Dim months = ReadMeasures(ci, CDeviceJUST868.e_TC_5_7_Reading_Type.MONTLY, 0)
+        Dim leap = ReadMeasures(ci, CDeviceJUST868.e_TC_5_7_Reading_Type.MONTLY, 26).Single(Function(m) m.daValue = New Date(2024, 2, 29))
         ci.CloseConnection()
+        ' the month end 29/02/2024 of 00012345 (759) is stored as well
+        Assert.Equal(759, CInt(leap.Measure))
         Assert.Equal(14 + 14 + 16, days.Count)
         Assert.Equal(15, months.Count)
         Assert.All(days, Sub(m) Assert.Equal(src.stMisure.ListOfDailyMeasuresNotReAligned.Single(Function(x) x.daValue.Date = m.daValue).Measure, m.Measure))

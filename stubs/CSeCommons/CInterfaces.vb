@@ -550,10 +550,12 @@ Namespace CSeCommons
                 m_u32TxPackets += 1UI
                 TraceFrame("TC", tcFrame, operationName)
 
-                Dim tmFrame As Byte() = DeviceHost.CDeviceHost.Instance.Transact(m_strPortName, tcFrame)
+                Dim tmRssi As Integer
+                Dim tmFrame As Byte() = DeviceHost.CDeviceHost.Instance.Transact(m_strPortName, tcFrame, tmRssi)
                 ' The answer to this TC echoes its sequence number; anything else counts as no answer.
                 If tmFrame IsNot Nothing AndAlso tmFrame.Length >= FRAME_HEADER_SIZE AndAlso tmFrame(4) = tcFrame(4) Then
                     m_u32RxPackets += 1UI
+                    m_s32LastRSSI = tmRssi
                     TraceFrame("TM", tmFrame, operationName)
                     tmResponse = tmFrame
                     rssi = m_s32LastRSSI

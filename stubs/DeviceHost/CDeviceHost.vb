@@ -221,8 +221,9 @@ Namespace DeviceHost
 
         ''' <summary>
         ''' Hands one TC frame to the device that would hear it and returns its TM frame, or Nothing (timeout).
+        ''' rssi: signal strength of that TM as the dongle reports it, in dBm (the device's rssi negated); 0 on the wired link.
         ''' </summary>
-        Public Function Transact(port As String, tcFrame As Byte()) As Byte()
+        Public Function Transact(port As String, tcFrame As Byte(), Optional ByRef rssi As Integer = 0) As Byte()
             SyncLock s_Lock
                 If tcFrame Is Nothing OrElse tcFrame.Length < 15 Then Return Nothing
                 Dim dest As UShort = CUShort(tcFrame(2) Or (CInt(tcFrame(3)) << 8))
@@ -240,6 +241,7 @@ Namespace DeviceHost
                     Next
                 End If
                 If d Is Nothing Then Return Nothing
+                rssi = If(IsRadioPort(port), -CInt(d.Rssi), 0)
                 Dim tm As Byte() = d.Execute(tcFrame)
                 ' TC 1.13 "force sleep": the device stops answering until the next wake-up.
                 If d.ForcedSleep AndAlso m_Awake Is d Then m_Awake = Nothing

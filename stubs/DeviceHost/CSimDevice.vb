@@ -188,7 +188,7 @@ Namespace DeviceHost
         End Sub
 
         Private Shared Function IsDayMonth(day As Integer, month As Integer) As Boolean
-            Return month >= 1 AndAlso month <= 12 AndAlso day >= 1 AndAlso day <= Date.DaysInMonth(2001, month)
+            Return month >= 1 AndAlso month <= 12 AndAlso day >= 1 AndAlso day <= Date.DaysInMonth(2000, month)
         End Function
 
 #End Region
