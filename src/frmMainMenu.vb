@@ -94,7 +94,7 @@ Public Class frmMainMenu
         ShowAndDispose(f)
         '' The form leaves the consumption read to its caller
         If f.GetInstallationStatus Then
-            MessageBox.Show("Consumo al " & f.PreParamRequestConsumptionDate.ToShortDateString & ": " & f.PreParamRequestConsumptionValue & " (rettificato " & f.PreParamRequestConsumptionValue_Retified & ")" & vbNewLine & _
+            MessageBox.Show(If(f.Force_ReadRequestDate, "Consumo al " & f.PreParamRequestConsumptionDate.ToShortDateString & ": " & f.PreParamRequestConsumptionValue & " (rettificato " & f.PreParamRequestConsumptionValue_Retified & ")" & vbNewLine, "") & _
                             "Consumo attuale: " & f.PreParamActualConsumptionValue & " (rettificato " & f.PreParamActualConsumptionValue_Retified & ")", btnConsumption.Text)
         End If
     End Sub
