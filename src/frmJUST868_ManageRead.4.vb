@@ -61,6 +61,11 @@ Partial Public Class frmJUST868_ManageRead
             Dim StateReadingThread As New Threading.Thread(AddressOf StateReading)
             m_StopReadingThreadActive = True
             StateReadingThread.Start()
+            ' The status dialog disables the other forms before it creates its window: this thread
+            ' touches them again only after that.
+            Do Until statusReading.IsHandleCreated
+                Thread.Sleep(10)
+            Loop
 
             ' Lets pending window messages run so that the form and the status dialog can paint
             ' before the blocking read.
@@ -79,6 +84,13 @@ Partial Public Class frmJUST868_ManageRead
             Dim boReadOutcomes As Boolean = MyDev868.ExecuteAdvancedReading(txtWORPanID.Text, txtWORCH.Text, Thedevice, _
                                               BuildingPassword, stInfoRead, True, StartupMode, _
                                               False, boPanStatusIsOk, AdvancedReadRetries, "")
+
+            ' The status thread ends its loop and its dialog closes on its own thread (aborting a thread
+            ' that runs a dialog breaks the windowing under Mono). Join waits until it has ended; only
+            ' then does the next device create its own status dialog and thread.
+            m_StopReadingThreadActive = False
+            statusReading.Invoke(New MethodInvoker(AddressOf statusReading.Close))
+            StateReadingThread.Join()
 
             If boReadOutcomes Then
 
@@ -110,16 +122,6 @@ Partial Public Class frmJUST868_ManageRead
                     Close()
                 End If
             End If
-
-            ' The status thread ends its loop and its dialog closes on its own thread (aborting a thread
-            ' that runs a dialog breaks the windowing under Mono). Join waits until it has ended; only
-            ' then does the next device create its own status dialog and thread.
-            Do Until statusReading.IsHandleCreated
-                Thread.Sleep(10)
-            Loop
-            m_StopReadingThreadActive = False
-            statusReading.Invoke(New MethodInvoker(AddressOf statusReading.Close))
-            StateReadingThread.Join()
 
         Next
         ' Also cleared when SerialNumbers is empty and the loop body never runs.
