@@ -331,15 +331,17 @@ EXIT_PRD_TEST:
                 End If
                 ' The device is pointed at the radio bridge first. The bridge's own network info
                 ' and power level are then set from the WSL_* properties. A failure in either step
-                ' returns without closing the port just opened.
+                ' closes the port just opened and returns.
                 m_100R.SetCurrentInterface = m_wsl868.connection
                 'Configura le info e verifica che il setup vada nella tabella della WSL
                 If m_wsl868.connection.SET_NetworkInfo(WSL_NA, WSL_CH, WSL_NID, 4000) = False Then
                     ErrorCode = E_ERROR_CODE.CANNOT_CONFIGURE_RADIO_WSL
+                    m_wsl868.CloseConnection()
                     Return False
                 End If
                 If m_wsl868.connection.WSL868Interface.WSL868_SetPowerLevel(WSL_PL, 4000) = False Then
                     ErrorCode = E_ERROR_CODE.CANNOT_CONFIGURE_RADIO_WSL
+                    m_wsl868.CloseConnection()
                     Return False
                 End If
             End If
@@ -818,9 +820,10 @@ EXIT_PRD_TEST:
             d_stTC14.SerialNumber = ""
             ReDim d_stTC14.LCDchars(5)
             Dim stErrCode14 As CTMTC.e_TMTC_ERRORCODES
-            ' If this first TC fails, the method returns before CloseConnetion is called.
+            ' If this first TC fails, the method closes the connection and returns.
             If m_100R.TC_1_14_ProductionTest(d_stTC14, stErrCode14, d_stTM14) = False Then
                 ErrorCode = CType(stErrCode14, E_ERROR_CODE)
+                CloseConnetion(interfaceType, ErrorCode)
                 Return False
             End If
         End If
@@ -1249,10 +1252,11 @@ EXIT_PRD_TEST:
         'Tipo di interfaccia da aprire
         If OpenConnetion(interfaceType, ErrorCode) = False Then Return False
         ' The length check runs after the port is opened. A code over 12 characters shows a
-        ' message box and returns False without closing the connection or setting ErrorCode. A
-        ' Nothing FwCode throws here.
+        ' message box, closes the connection and returns False, setting ErrorCode only if the
+        ' close fails. A Nothing FwCode throws here.
         If FwCode.Length > 12 Then
             MessageBox.Show("FW Code troppo lungo", m_ApplicationName)
+            CloseConnetion(interfaceType, ErrorCode)
             Return False
         End If
 
