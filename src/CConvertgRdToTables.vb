@@ -240,7 +240,7 @@ Public Class CConvertgRdToTables
         End Try
 
         Dim installDate As Date = SEUTILS.CUtils.ConvertInstallDateStringToDate(stDeviceInfoRead.stConfiguration.stConfig.INST_DATE)
-        If IsNothing(installDate) Then
+        If installDate = Date.MinValue Then
             info(0).Item(COL_INSTALL_DATE) = DBNull.Value
         Else
             info(0).Item(COL_INSTALL_DATE) = installDate

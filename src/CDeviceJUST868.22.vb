@@ -47,7 +47,7 @@ Partial Public Class CDeviceJUST868
             ' of the last failure.
             sText = sText & MLString.ml_string(1068, "Stato = ") & DetermineCurrentDeviceState(stJUSTInfoRead.stStatus.stStatusJUST868.u8ApplicationState, stJUSTInfoRead.stStatus.stStatusJUST868.u16IBIT, stJUSTInfoRead.stStatus.stStatusJUST868.u16CBIT, stJUSTInfoRead.stStatus.stStatusJUST868.stLastFailures.ErrorCode).ToString() & vbCrLf
             Dim daInstall As Date = ConvertInstallDateStringToDate(stJUSTInfoRead.stConfiguration.stConfig.INST_DATE)
-            If IsNothing(daInstall) Then
+            If daInstall = Date.MinValue Then
                 daInstall = Now
             End If
             If stJUSTInfoRead.stStatus.stStatusJUST868.u8ApplicationState <> e_OPERATIVE_MODES.UNPARAMETRIZED And stJUSTInfoRead.stStatus.stStatusJUST868.u8ApplicationState <> e_OPERATIVE_MODES.UNIT_SCALE Then
