@@ -450,12 +450,14 @@ GetConfigTableFromDeviceDescriptor_Exit:
             ' Conversion and Validation of TM52 byte array to Current Year periodic measure
             u16TMTCError = CSeCommons.CTMTC.TMTC_ValidateProcessTM(CSeCommons.CTMTC.t_TMTC_TM_TypeSubType.TM52_DOWNLOAD_YEAR_MEASURES, au8BufferTC, au8BufferTM, True)
 
-            ' If this reply fails validation, the second request is still sent and only its result
-            ' is returned.
+            ' If this reply fails validation, its error is returned and the second request is not
+            ' sent.
             If u16TMTCError = e_TMTC_ERRORCODES.NO_ERROR Then
                 If Not ConvertByteArray_2_RTU_CURRENT_YEAR(au8BufferTM, stPeriodMeasure.stCurrentPeriod) Then
                     Return e_TMTC_ERRORCODES.ERROR_GENERIC
                 End If
+            Else
+                Return u16TMTCError
             End If
 
             '******************************************************************************************
@@ -520,9 +522,7 @@ GetConfigTableFromDeviceDescriptor_Exit:
                 ' One request per month, with selector 1 to 12.
                 au8CalendarReading(0) = (nj + 1)
                 u16TMTCError = m_CInterface.SendTCWaitTM(TMTC_Channel, CSeCommons.CTMTC.t_TMTC_TC_TypeSubType.TC53_DOWNLOAD_DAILY_MEASURES, au8CalendarReading, au8BufferTC, stOperationName, 0, True, 0, 0)
-                ' A send failure returns at once with the months read so far. A validation failure
-                ' leaves that month at 0 and the loop continues; the result for the last month is
-                ' what is returned.
+                ' A send or validation failure returns at once with the months read so far.
                 If u16TMTCError <> CSeCommons.CTMTC.e_TMTC_ERRORCODES.NO_ERROR Then
                     Return u16TMTCError
                 End If
@@ -537,6 +537,8 @@ GetConfigTableFromDeviceDescriptor_Exit:
                     For ni = 0 To 30
                         stDailyMeas.Daily(nk + ni) = ConvertBytesToUint16(au8BufferTM((2 * ni) + 1 + 1), au8BufferTM((2 * ni) + 0 + 1))
                     Next
+                Else
+                    Return u16TMTCError
                 End If
             Next
 
@@ -562,11 +564,10 @@ GetConfigTableFromDeviceDescriptor_Exit:
 
     Public ReadOnly Property NumberOfTC_DownloadFailure As Integer
         Get
-            ' CInt rounds the quotient to the nearest integer, with ties to even, rather than
-            ' rounding up. For example, 23 entries at 5 per TC is 4.6, which gives 5. A per-TC
-            ' count of 0 makes the quotient infinite or NaN, and CInt then throws
+            ' The quotient is rounded up. For example, 21 entries at 5 per TC is 4.2, which gives 5. A
+            ' per-TC count of 0 makes the quotient infinite or NaN, and CInt then throws
             ' OverflowException.
-            Return CInt(Me.m_TotalNumberOfEntry / Me.m_NumberOfFailureEntryPerTC)
+            Return CInt(Math.Ceiling(Me.m_TotalNumberOfEntry / Me.m_NumberOfFailureEntryPerTC))
 
         End Get
     End Property
@@ -636,14 +637,16 @@ GetConfigTableFromDeviceDescriptor_Exit:
                 'Coversion Byte2Struct
                 If u16TMTCError = e_TMTC_ERRORCODES.NO_ERROR Then
                     ' Each entry is 8 bytes: a 6-byte timestamp followed by the 16-bit error code
-                    ' at offsets 6-7. When a reply fails validation, iFail does not advance, so
-                    ' entries from later replies fill its slots.
+                    ' at offsets 6-7. When a reply fails validation, its error is returned at
+                    ' once.
                     For idx2 = 0 To u16RTUPacketSize - 1
                         Dim i As Integer = 0 + (idx2 * 8) 'ADDRESS
                         FailureList(iFail).stTime = SEUTILS.CUtils.ConvertBytesToTimeStamp(au8BufferTM((i) + 0), au8BufferTM((i) + 1), au8BufferTM((i) + 2), au8BufferTM((i) + 3), au8BufferTM((i) + 4), au8BufferTM((i) + 5), False)
                         FailureList(iFail).ErrorCode = SEUTILS.CUtils.ConvertBytesToUint16(au8BufferTM((i) + 7), au8BufferTM((i) + 6))
                         iFail = iFail + 1
                     Next
+                Else
+                    Return u16TMTCError
                 End If
             Next
             Return u16TMTCError
@@ -1310,6 +1313,7 @@ GetConfigTableFromDeviceDescriptor_Exit:
                 taylor_f(5) = Convert.ToUInt16(dtEXP.Rows(i).Item("U16_F5"))
                 taylor_f(6) = Convert.ToUInt16(dtEXP.Rows(i).Item("U16_F6"))
                 taylor_f(7) = Convert.ToUInt16(dtEXP.Rows(i).Item("U16_F7"))
+                GetTaylorSerie = True
                 Exit For
             End If
         Next
