@@ -568,13 +568,13 @@ Partial Public Class CDeviceJUST868
             ' The Kc1 pair is used whenever either Kc2 factor is zero or boCover is set. Otherwise
             ' the Kc2 pair is used.
             If Kc2 = 0 Or preParaKc2 = 0 Or boCover Then
-                ' Convert.ToUInt16 rounds half to even, so 1080.5 gives 1080 and 1081.5 gives
-                ' 1082. It throws OverflowException for a product of 65535.5 or more, below -0.5,
-                ' or NaN. A zero previous factor makes the ratio infinity or NaN. All these cases
-                ' end in the Catch.
-                dConsumption = Convert.ToUInt16((Kq60 / preParaKq60 * (Kc1 / preParaKc1)) * dConsumption)
+                ' The product is clamped to 0xFFFF below. The final Convert.ToUInt16 rounds half to
+                ' even, so 1080.5 gives 1080 and 1081.5 gives 1082. It throws OverflowException
+                ' for a product below -0.5, or NaN. A zero previous factor makes the ratio
+                ' infinity, which is clamped, or NaN. Negative and NaN cases end in the Catch.
+                dConsumption = (Kq60 / preParaKq60 * (Kc1 / preParaKc1)) * dConsumption
             Else
-                dConsumption = Convert.ToUInt16((Kq60 / preParaKq60 * (Kc2 / preParaKc2)) * dConsumption)
+                dConsumption = (Kq60 / preParaKq60 * (Kc2 / preParaKc2)) * dConsumption
             End If
             If dConsumption > &HFFFF Then
                 dConsumption = &HFFFF
@@ -582,8 +582,8 @@ Partial Public Class CDeviceJUST868
             GetConsumptionCorrectionFromFactoryDefaultValues = Convert.ToUInt16(dConsumption)
         Catch ex As Exception
             g_CTraceLog.TraceException(ex, False)
-            ' On any exception the uncorrected consumption is returned. For example, a ratio of 2
-            ' on 40000 would give 80000, so 40000 comes back.
+            ' On any exception the uncorrected consumption is returned. For example, a NaN ratio
+            ' on 40000 gives 40000 back.
             GetConsumptionCorrectionFromFactoryDefaultValues = u16Consumption
         End Try
     End Function
