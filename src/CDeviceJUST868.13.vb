@@ -355,9 +355,10 @@ Partial Public Class CDeviceJUST868
       End If
 
 
-    Catch
-      ' Any exception returns False with no message and no trace, even when DisableMessage is
-      ' False.
+    Catch ex As Exception
+      ' Any exception is traced and returns False with a failure ErrorCode.
+      g_CTraceLog.TraceException(ex, Not DisableMessage)
+      If ErrorCode = CTMTC.e_TMTC_ERRORCODES.TMTC_REPLY_TM_OK Then ErrorCode = CTMTC.e_TMTC_ERRORCODES.ERROR_GENERIC
       Return False
     End Try
 ' Both error branches arrive here with boRes False.
