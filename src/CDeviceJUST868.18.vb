@@ -359,6 +359,8 @@ Partial Public Class CDeviceJUST868
                     TMTime = DateTime.MinValue
                 End If
 
+            Else
+                Return False
             End If
 
             Return True
@@ -425,6 +427,8 @@ Partial Public Class CDeviceJUST868
                     Daily(byIndex) = _
                         SEUTILS.CUtils.ConvertBytesToUint16(buff(byIndex * 2 + 1 + 1), buff(byIndex * 2 + 0 + 1))
                 Next
+            Else
+                Return False
             End If
 
             Return True
