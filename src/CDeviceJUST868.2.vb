@@ -84,9 +84,11 @@ Partial Public Class CDeviceJUST868
     '-------------------------------------------------------------------------------
     Public ReadOnly Property NumberOfTC_DownloadFailure() As Integer
         Get
-            ' CInt rounds the quotient to the nearest integer, ties to even. 10 entries at 4 per
-            ' TC give 2.5, which is returned as 2.
-            Return CInt(Me.m_TotalNumberOfEntry / Me.m_NumberOfFailureEntryPerTC)
+            ' The per-TC count is capped as in the download, and the quotient is rounded up. 10
+            ' entries at 4 per TC give 2.5, which is returned as 3.
+            Dim PerTC As Integer = Me.m_NumberOfFailureEntryPerTC
+            If PerTC = 0 OrElse PerTC > 4 Then PerTC = 4
+            Return CInt(Ceiling(Me.m_TotalNumberOfEntry / PerTC))
         End Get
     End Property
 
@@ -226,6 +228,8 @@ Partial Public Class CDeviceJUST868
                         FailureList(FailureIdx).ErrorCode = ConvertBytesToUint16(u8TMData(Idx + 7), u8TMData(Idx + 6))
                         FailureIdx = FailureIdx + 1
                     Next
+                Else
+                    Return False
                 End If
             Next u16SIDIdx
             Return True
@@ -275,9 +279,9 @@ Partial Public Class CDeviceJUST868
 
         MaxPacketSize = 32
         GetConfigTableAddresses(stDeviceDescriptor, FactoryTableStartAddress, ConfigTableByteSize, ConfigTableStartAddress)
-        ' This counts packets over the whole table, factory part included, rounded to nearest: 244
-        ' / 32 = 7.625 gives 8.
-        Return CInt(ConfigTableByteSize / MaxPacketSize)
+        ' This counts the packets of the factory part and of the configuration part, each rounded
+        ' up: 128 and 132 bytes give 4 + 5 = 9.
+        Return CInt(Ceiling(ConfigTableStartAddress / MaxPacketSize)) + CInt(Ceiling((ConfigTableByteSize - ConfigTableStartAddress) / MaxPacketSize))
     End Function
 
     Public Function NumberOfTC_WriteConfiguration(ByVal stDeviceDescriptor As CSeCommons.CDevice.t_PRODUCT_DESCRIPTOR) As Integer
@@ -288,8 +292,8 @@ Partial Public Class CDeviceJUST868
 
         MaxPacketSize = 32
         GetConfigTableAddresses(stDeviceDescriptor, FactoryTableStartAddress, ConfigTableByteSize, ConfigTableStartAddress) 'Read Parameter Descriptor using GetConfigTableAddresses
-        ' This counts only the configuration part: (260 - 128) / 32 = 4.125 gives 4.
-        Return CInt((ConfigTableByteSize - ConfigTableStartAddress) / MaxPacketSize)
+        ' This counts only the configuration part, rounded up: (260 - 128) / 32 = 4.125 gives 5.
+        Return CInt(Ceiling((ConfigTableByteSize - ConfigTableStartAddress) / MaxPacketSize))
     End Function
 
     Public Function TC_13_2_ReadConfiguration(ByVal StartAddr As Integer, ByVal PacketSizeByte As Integer, ByRef DataPacket As Byte(), Optional ByVal DisableMessage As Boolean = False) As e_TMTC_ERRORCODES
@@ -318,8 +322,8 @@ Partial Public Class CDeviceJUST868
         TCDataPacket(2) = ReadSize
         ErrorCode = m_CInterface.SendTCWaitTM(m_CInterface.m_stChannel, t_TMTC_TC_TypeSubType.TC_13_2_READ_CONFIGURATION, TCDataPacket, AnswerDataPacket, strTCCommandName, 0, True, 0, 0)
         If ErrorCode <> e_TMTC_ERRORCODES.TMTC_I_ERR_NO_ERROR Then
-            ' Message boxes here appear only when DisableMessage is True.
-            If DisableMessage = True Then
+            ' Message boxes here appear only when DisableMessage is False.
+            If DisableMessage = False Then
                 MessageBox.Show(ml_string(1774, "TC/TM Command Aborted due to ") + ErrorCode.ToString, strTCCommandName)
             End If
             Return ErrorCode
@@ -330,7 +334,7 @@ Partial Public Class CDeviceJUST868
         If ErrorCode <> e_TMTC_ERRORCODES.TMTC_I_ERR_NO_ERROR Then
             'Non viene riconosciuto il pacchetto associato al comando
             Dim byTMType As t_TMTC_TM_TypeSubType = CType(AnswerDataPacket(8), t_TMTC_TM_TypeSubType)
-            If DisableMessage = True Then
+            If DisableMessage = False Then
                 MessageBox.Show(ml_string(1472, "Received Bad Response, Expceted : ") + t_TMTC_TM_TypeSubType.TM_13_2_READ_CONFIGURATION.ToString + ml_string(1473, ", Received ") + byTMType.ToString, ml_string(1474, "Error"))
             End If
             Return ErrorCode
@@ -462,13 +466,13 @@ Partial Public Class CDeviceJUST868
             Dim au8FabricTableData As Byte() = Nothing
             ' The factory part runs from offset 0 up to the configuration start, so its length
             ' equals u16ConfigTableStartAddr.
-            ReadDeviceMemory(u16StartByteOffset, u16ConfigTableStartAddr, au8FabricTableData, ErrorCode)
+            If Not ReadDeviceMemory(u16StartByteOffset, u16ConfigTableStartAddr, au8FabricTableData, ErrorCode) AndAlso ErrorCode = e_TMTC_ERRORCODES.TMTC_I_ERR_NO_ERROR Then ErrorCode = e_TMTC_ERRORCODES.TMTC_I_ERR_GENERIC_FAILURE
             If ErrorCode <> e_TMTC_ERRORCODES.TMTC_I_ERR_NO_ERROR Then Return False
             'LEGGI TABELLA CONFIGURAZIONE
             Dim au8ConfigTableData As Byte() = Nothing
             ' Reads from the start of the configuration part up to ConfigTableByteSize, which is
             ' an end offset counted from address 0. For FW0004 this is 260 - 128 = 132 bytes.
-            ReadDeviceMemory(u16ConfigTableStartAddr, CUShort(m_RTUConfigTableByteSize - u16ConfigTableStartAddr), au8ConfigTableData, ErrorCode)
+            If Not ReadDeviceMemory(u16ConfigTableStartAddr, CUShort(m_RTUConfigTableByteSize - u16ConfigTableStartAddr), au8ConfigTableData, ErrorCode) AndAlso ErrorCode = e_TMTC_ERRORCODES.TMTC_I_ERR_NO_ERROR Then ErrorCode = e_TMTC_ERRORCODES.TMTC_I_ERR_GENERIC_FAILURE
             If ErrorCode <> e_TMTC_ERRORCODES.TMTC_I_ERR_NO_ERROR Then Return False
             'Compose  the Vector of Config Data
             ReDim au8DataPacket(au8FabricTableData.Length + au8ConfigTableData.Length - 1)
@@ -529,9 +533,9 @@ Partial Public Class CDeviceJUST868
 
                 ' Only the last packet shrinks; every earlier one reads the full 32 bytes.
                 If u16NumBytesStillToRead < MaxDataPktSize Then MaxDataPktSize = u16NumBytesStillToRead
-                ' Passing False keeps TC_13_2_ReadConfiguration from showing a message box for
+                ' Passing True keeps TC_13_2_ReadConfiguration from showing a message box for
                 ' each failed packet.
-                ErrorCode = TC_13_2_ReadConfiguration(i, MaxDataPktSize, DeviceDataPacket, False)
+                ErrorCode = TC_13_2_ReadConfiguration(i, MaxDataPktSize, DeviceDataPacket, True)
                 If ErrorCode <> e_TMTC_ERRORCODES.TMTC_I_ERR_NO_ERROR Then Return False
 
                 'RECOPIA IL PACKETSIZE LETTO NELL'ARRAY GLOBALE
@@ -605,7 +609,8 @@ Partial Public Class CDeviceJUST868
             If (ConvertJUST868ByteArrayToGetStatus(m_ProdDescr, au8Buffer, stJUST868Status)) Then Return True
             Return False
         Catch ex As Exception
-            ' Unlike the other methods, this one does not write exceptions to the trace log.
+            ELSALIN_globals.g_CTraceLog.TraceException(ex, False)
+            If ErrorCode = e_TMTC_ERRORCODES.TMTC_I_ERR_NO_ERROR Then ErrorCode = e_TMTC_ERRORCODES.TMTC_I_ERR_GENERIC_FAILURE
             Return False
 
         End Try
