@@ -319,7 +319,7 @@ Partial Public Class CDeviceJUST868
                     End If
                 Else
                     stJUST868InfoRead.stDebugFailureNotReAligned.boPresent = False
-                    stJUST868InfoRead.stDebugFailureNotReAligned.stFailures = stLocalFailure
+                    stJUST868InfoRead.stDebugFailureNotReAligned.stFailures = Nothing
 
                 End If
                 ' Metering status, measurements and configuration are read in this order. Any
@@ -428,6 +428,7 @@ Partial Public Class CDeviceJUST868
                     ' the record, but boReadWasOk stays False and the function returns False.
                     If TC_1_6_ResetDevice(stResetTime, 99, False) = False Then
                         ConsoleMessage(MLString.ml_string(1353, "Esegui reset Finale...ERRORE!"), m_boHideInternalMessages = False)
+                        CloseConnectedInterface()
                         boFunctionReturnValue = False
                     Else
                         ConsoleMessage(MLString.ml_string(3454, "Esegui reset Finale...OK!"), m_boHideInternalMessages = False)
