@@ -123,6 +123,7 @@ Partial Public Class CDeviceJUST868
             If sTmpString <> "" Then
                 sTmpString = sHeader & sTmpString
             End If
+            Return True
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show(ex.Message)
             Return False
