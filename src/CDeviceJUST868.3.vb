@@ -93,6 +93,7 @@ Partial Public Class CDeviceJUST868
                 Return False
             End If
         Catch ex As Exception
+            g_CTraceLog.TraceException(ex, False)
             Return False
         End Try
     End Function
@@ -650,6 +651,7 @@ Partial Public Class CDeviceJUST868
                 taylor_f(5) = Convert.ToUInt16(dtEXP.Rows(i).Item("U16_F5"))
                 taylor_f(6) = Convert.ToUInt16(dtEXP.Rows(i).Item("U16_F6"))
                 taylor_f(7) = Convert.ToUInt16(dtEXP.Rows(i).Item("U16_F7"))
+                GetTaylorSerie = True
                 Exit For
             End If
         Next
@@ -762,10 +764,11 @@ Partial Public Class CDeviceJUST868
                                               TelecomanData, DescriptorPacket, CurrentMessage, 0, True, 0, 0)
 
         If CType(ErrorCode, UInteger) <> 0 Then
+            m_CInterface.m_stChannel = CH
             Return False
         Else
             ' CH was taken from m_stChannel before the timeout change and is assigned back once
-            ' the send has succeeded.
+            ' the send has returned, whatever its result.
             m_CInterface.m_stChannel = CH
             ' An erase is acknowledged with the same NOTIFY_RESET telemetry as a reset.
             ErrorCode = TMTC_ValidateProcessTM(t_TMTC_TM_TypeSubType.TM_1_7_NOTIFY_RESET, DescriptorPacket, DataPacket, True)
