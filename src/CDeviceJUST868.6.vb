@@ -610,7 +610,7 @@ Partial Public Class CDeviceJUST868
                 i += 1
                 au8Buffer(i) = UNSPECIFIED_ADDR_BYTEVALUE
                 i += 1
-                Debugger.Break()
+                If Debugger.IsAttached Then Debugger.Break()
             End If
 
             'lavoro quindi su 2d:

@@ -619,9 +619,9 @@ Partial Public Class CDeviceJUST868
                 u8Index = u8Index + 1
                 au8Buffer(u8Index) = 255
                 u8Index = u8Index + 1
-                ' An unmapped mode breaks into the debugger but is still written as FF FF, the
+                ' An unmapped mode breaks into an attached debugger but is still written as FF FF, the
                 ' same as DEFAULT_MODE. Reading it back therefore gives DEFAULT_MODE, not UNKNWON.
-                Debugger.Break()
+                If Debugger.IsAttached Then Debugger.Break()
             End If
 
             '     uint8_t activateTamperProtection;
