@@ -491,7 +491,7 @@ Partial Public Class CDeviceJUST868
 			Return True
 
 		Catch ex As Exception
-
+			If fileStream IsNot Nothing Then fileStream.Close()
 			Return False
 		End Try
 
