@@ -31,11 +31,12 @@ Public Class dlgEndPeriodTable
 
         If m_ListOfMeasure IsNot Nothing Then
             Dim newRow As DataRow
+            Dim idx As Integer = 0
             For Each entry As CDeviceJUST868.t_JUST_READ_OUTPUT_ENTRY In m_ListOfMeasure
                 newRow = m_Dt.NewRow
-                ' IndexOf returns the first equal entry, so duplicate entries show the same
-                ' position, and the list is rescanned for every row.
-                newRow("Index") = m_ListOfMeasure.IndexOf(entry)
+                ' The position is counted while iterating, so each entry shows its own index.
+                newRow("Index") = idx
+                idx += 1
                 newRow("EndPeriodType") = entry.Origin.ToString
                 newRow("Date") = entry.daValue
                 newRow("MeasureValue") = entry.Measure
