@@ -42,25 +42,24 @@ Public Class dlgErrorCode
         Dim v As UInt16
         Dim x As UInt16
 
-        If ConvertString2Uint16("0x" & txtErrorCode.Text, v) = True Then
+        Dim parsed As Boolean = ConvertString2Uint16("0x" & txtErrorCode.Text, v)
 
-            For Each ct As Control In Me.Controls
-                ' Every font is reset first, so bold left by the previous value is cleared.
-                ct.Font = New Font(ct.Font.FontFamily, ct.Font.Size, FontStyle.Regular)
+        For Each ct As Control In Me.Controls
+            ' Every font is reset first, so bold left by the previous value is cleared.
+            ct.Font = New Font(ct.Font.FontFamily, ct.Font.Size, FontStyle.Regular)
 
-                If Not String.IsNullOrEmpty(txtErrorCode.Text) Then
-                    If ct.Name.StartsWith("lbl") Then
-                        'Trovato il label
-                        ConvertString2Uint16("0x" & ct.Name.Substring(3), x)
+            If parsed AndAlso Not String.IsNullOrEmpty(txtErrorCode.Text) Then
+                If ct.Name.StartsWith("lbl") Then
+                    'Trovato il label
+                    ConvertString2Uint16("0x" & ct.Name.Substring(3), x)
 
-                        ' Any shared bit bolds a label, e.g. 0005 bolds 0001 and 0004.
-                        If (v And x) > 0 Then
-                            ct.Font = New Font(ct.Font.FontFamily, ct.Font.Size, FontStyle.Bold)
-                        End If
+                    ' Any shared bit bolds a label, e.g. 0005 bolds 0001 and 0004.
+                    If (v And x) > 0 Then
+                        ct.Font = New Font(ct.Font.FontFamily, ct.Font.Size, FontStyle.Bold)
                     End If
                 End If
-            Next
-        End If
+            End If
+        Next
     End Sub
 
     Private Sub buttClose_Click(sender As Object, e As EventArgs) Handles buttClose.Click
