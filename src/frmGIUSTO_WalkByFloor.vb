@@ -77,7 +77,7 @@ Partial Public Class frmGIUSTO_WalkByFloor
         ''' </summary>
         Public Function UpdateListOfRequestedConsumption(ByVal SN As String, ByVal newvalue As List(Of frmJUST868_ManageInstall.CConsumption)) As Boolean
             Dim iidx As Integer
-            For iidx = 0 To Me.ListOfRequestedConsumption.Count - 1
+            For iidx = Me.ListOfRequestedConsumption.Count - 1 To 0 Step -1
                 If (Me.ListOfRequestedConsumption.Item(iidx).SN = SN) Then
                     Me.ListOfRequestedConsumption.RemoveAt(iidx)
                     Dim nr As CListOfRequestedConsumptionForSN = New CListOfRequestedConsumptionForSN
