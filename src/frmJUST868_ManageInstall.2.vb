@@ -375,7 +375,7 @@ Partial Public Class frmJUST868_ManageInstall
             Dim cur_C1comp_TRcorr As CDeviceJUST868.t_C1comp_TRcorr = New CDeviceJUST868.t_C1comp_TRcorr
 
             st_new_config.C1comp_TRcorrMode = CDeviceJUST868.E_C1CompMode.NONE
-            For N As Integer = 0 To st_new_config.C1comp_TRcorr.Count - 1
+            For N As Integer = 0 To CDeviceJUST868.DEFAULT_C1COMP_TR.Length - 1
                 cur_C1comp_TRcorr.fTR = CDeviceJUST868.DEFAULT_C1COMP_TR(N)
                 cur_C1comp_TRcorr.fTRerr = CDeviceJUST868.DEFAULT_C1COMP_TRerr(N)
                 st_new_config.C1comp_TRcorr.Add(cur_C1comp_TRcorr)
