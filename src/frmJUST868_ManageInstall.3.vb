@@ -335,6 +335,7 @@ Partial Public Class frmJUST868_ManageInstall
         End Get
         Set(ByVal value As Byte)
             txtWORCH.Text = "0x" + value.ToString("X2")
+            Me.m_stDeviceInstallInfo.stConfigurationWritten.stConfig.RADIO1_CH = value
         End Set
     End Property
 
@@ -719,10 +720,14 @@ Partial Public Class frmJUST868_ManageInstall
             Me.ttssbCOMMport.Text = ""
         End If
 
+        Dim oldStatusImage As System.Drawing.Image = ttssbConnectionStatus.Image
         If (m_CInterface.IsConnetted = True) Then
             ttssbConnectionStatus.Image = My.Resources.connected.ToBitmap
         Else
             ttssbConnectionStatus.Image = My.Resources.not_connected.ToBitmap
+        End If
+        If Not IsNothing(oldStatusImage) Then
+            oldStatusImage.Dispose()
         End If
 
         Me.ttssbConnectionStatus.Text = m_CInterface.ConnectionStatus.ToString
