@@ -88,7 +88,10 @@ Partial Public Class frmJUST868_ManageInstall
                     Optional ByVal boOpenPannel As Boolean = False) As Boolean
 
         If boOpenPannel Then
-            Call GIUSTO_OpenFileInstall(filename, m_stDeviceInstallInfo)
+            If Not GIUSTO_OpenFileInstall(filename, m_stDeviceInstallInfo) Then
+                MessageBox.Show(MLString.ml_string(1261, "Impossibile aprire il file"))
+                Return False
+            End If
             Call UpdatePannelFromStruct(filename)
             Application.DoEvents()
 
@@ -162,6 +165,7 @@ Partial Public Class frmJUST868_ManageInstall
             End If
 
             Call UpdatePannelFromStruct(cfile)
+            Return True
 
         Catch ex As Exception
             m_filename = cfile
@@ -176,16 +180,17 @@ Partial Public Class frmJUST868_ManageInstall
 
         Try
 
-            Dim StreamIn2254 As FileStream = File.Open(filename, FileMode.Open)
-            Dim serial As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+            Using StreamIn2254 As FileStream = File.Open(filename, FileMode.Open)
+                Dim serial As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
 
-            If Not File.Exists(filename) Then
-                Return False
-            End If
+                If Not File.Exists(filename) Then
+                    Return False
+                End If
 
-            stDeviceInstallInfo = serial.Deserialize(StreamIn2254)
+                stDeviceInstallInfo = serial.Deserialize(StreamIn2254)
 
-            StreamIn2254.Close()
+                StreamIn2254.Close()
+            End Using
 
             Return True
 
@@ -208,6 +213,7 @@ Partial Public Class frmJUST868_ManageInstall
                                                                                            0)
 
             strDeviceModelLong += " - SN " & m_stDeviceInstallInfo.stDeviceDescriptor.SerialNumber
+            If Text.IndexOf(" File: ") >= 0 Then Text = Text.Substring(0, Text.IndexOf(" File: "))
             Text += " File: " & strDeviceModelLong
             Call PopulateDevicePannel(m_stDeviceInstallInfo.stDeviceDescriptor, Color.Black)
 
@@ -295,7 +301,8 @@ Partial Public Class frmJUST868_ManageInstall
         txtWrite_Radio_NA.Text = "0x" & stInstallInfo.RADIO1_NA.ToString("X2")
         txtWrite_Radio_PL.Text = stInstallInfo.RADIO1_PWR.ToString
         txtInstallerCode.Text = stInstallInfo.CODICE_INST.ToString
-        dtpResetDate.Value = New Date(Now.Year, stInstallInfo.ESE_M, stInstallInfo.ESE_G)
+        ' A leap year: the picker shows and gives back only day and month, so 29/02 stays 29/02.
+        dtpResetDate.Value = New Date(2000, stInstallInfo.ESE_M, stInstallInfo.ESE_G)
 
         ' Checkt ft' the SUmmer protection is disactivated
         If stInstallInfo.HEAT_stSum = 0 Or stInstallInfo.HEAT_stSum = UInt16.MaxValue Or _
@@ -438,7 +445,7 @@ Partial Public Class frmJUST868_ManageInstall
                 Return False
             End If
 
-            stInstallDeviceInfo.stInputInfo.INST_DATE = dtpInstallDate.Value.ToString("yyMMddhhmmss")
+            stInstallDeviceInfo.stInputInfo.INST_DATE = dtpInstallDate.Value.ToString("yyMMddHHmmss")
             If CUtils.ConvertString2Uint16(txtRadiatorIndex.Text, U16Tmp) = False Then
                 ConsoleMessage("Unique Index is not a valid number", True, lblStatus, False, Nothing)
 
