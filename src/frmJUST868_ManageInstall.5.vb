@@ -212,24 +212,24 @@ Partial Public Class frmJUST868_ManageInstall
       If (rdbTxStop.Checked = True) Then stInstallDeviceInfo.stInputInfo.u8PRFPS30WorkMode = GIUSTO_100N_WORK_MODE.TX_STOP
       If (rdbTxOnly.Checked = True) Then stInstallDeviceInfo.stInputInfo.u8PRFPS30WorkMode = GIUSTO_100N_WORK_MODE.TX_ONLY
 
-      ' CUInt throws on non-numeric or negative text, and there is no Try here, so the exception
-      ' reaches the handler in GIUSTO_StartInstall. The limits are 65535 for the 16-bit delay and
-      ' 255 for the 8-bit counts.
-      If (CUInt(txtBurstSecDelay.Text.ToString) > 65535) Then
+      ' Non-numeric or negative text is reported as an invalid value. The limits are 65535 for the
+      ' 16-bit delay and 255 for the 8-bit counts.
+      Dim u32Value As UInteger
+      If (UInteger.TryParse(txtBurstSecDelay.Text.ToString, u32Value) = False OrElse u32Value > 65535) Then
         ConsoleMessage("'Burst Seconds Delay' is an invalid value", True, Nothing, False, Nothing)
         Return False
       Else
         stInstallDeviceInfo.stInputInfo.u16PRFPS30BurstSecDelay = CUInt(txtBurstSecDelay.Text.ToString)
       End If
 
-      If (CUInt(txtNumTxEachBurst.Text.ToString) > 255) Then
+      If (UInteger.TryParse(txtNumTxEachBurst.Text.ToString, u32Value) = False OrElse u32Value > 255) Then
         ConsoleMessage("'Num. Tx Each Burst' is an invalid value", True, Nothing, False, Nothing)
         Return False
       Else
         stInstallDeviceInfo.stInputInfo.u8PRFPS30TxEachBurst = CInt(txtNumTxEachBurst.Text.ToString)
       End If
 
-      If (CUInt(txtSecDelay.Text.ToString) > 255) Then
+      If (UInteger.TryParse(txtSecDelay.Text.ToString, u32Value) = False OrElse u32Value > 255) Then
         ConsoleMessage("'Tx Seconds Delay' is an invalid value", True, Nothing, False, Nothing)
         Return False
       Else
@@ -345,6 +345,7 @@ Partial Public Class frmJUST868_ManageInstall
       If buttExecute.Tag.ToString = "Start" Then
         buttExecute.Tag = "Stop"
         If (GetSelectedInterface(stSelectedInterface) = False) Then
+          buttExecute.Tag = "Start"
           Me.m_boInstallationStatus = False
           Return False
         End If
@@ -388,7 +389,7 @@ Partial Public Class frmJUST868_ManageInstall
     prbWaitAssociation.Enabled = True
     prbWaitAssociation.Visible = True
     lblAssociationSecondsLeft.Visible = True
-    cboInterfaceList.Enabled = True
+    cboInterfaceList.Enabled = False
     tlbuttEdit.Enabled = False
     buttCloseOK.Enabled = False
     Me.buttExecute.Text = "Stop"
@@ -509,6 +510,7 @@ Partial Public Class frmJUST868_ManageInstall
         str += ml_string(1769, "Scollegare la chiavetta e ripetere l'operazione.") & vbCrLf
         MessageBox.Show(str, Me.m_ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         ConsoleMessage(str, False, Nothing, False, Nothing)
+        Me.m_CInterface.Execute_CloseConnection(True, False)
         Return False
       End If
       Dim gen As Random
