@@ -263,6 +263,12 @@ Partial Public Class frmJUST868_ManageInstall
       Case e_StartupMode.AVOID_ACTION_TO_OPEN_LINK
         lblAssociationSecondsLeft.Visible = False
 
+        If IsNothing(m_CInterface) Then
+          m_boInstallationStatus = False
+          ExecuteInstallation_Actions = False
+          Exit Function
+        End If
+
         m_CInterface.m_stChannel.Port = m_CInterface.CurrentInterface
         m_CInterface.m_stChannel.Mode = m_CInterface.CurrentMode
         m_CInterface.m_stChannel.SrcNodeId = 65533
@@ -1355,7 +1361,8 @@ Partial Public Class frmJUST868_ManageInstall
 
                     ' After a failed read the code waits 1 s and tries up to three more times, 2 s
                     ' apart, so at most 7 s of waiting. The reset below runs whatever the outcome.
-                    If m_oDeviceJUST868.TC_5_1_GetStatus(&HFF, &HFF, stJUST868STATUS, au8TMPayLoad, e_errcode_tmp) = False Then
+                    Dim statusOk As Boolean = m_oDeviceJUST868.TC_5_1_GetStatus(&HFF, &HFF, stJUST868STATUS, au8TMPayLoad, e_errcode_tmp)
+                    If statusOk = False Then
 
                       CUtils.waitTime(1000)
                       Dim retry As Int32 = 2
@@ -1367,7 +1374,10 @@ Partial Public Class frmJUST868_ManageInstall
                         retry = retry - 1
                         CUtils.waitTime(2000)
                       End While
+                      statusOk = ris
+                    End If
 
+                    If statusOk = False Then
                       ConsoleMessage(MLString.ml_string(1361, "Leggi lo stato del Dispositivo dopo la Parametrizzazione....ERRORE!"), True, lblStatus)
                       m_boInstallationStatus = False
                       m_CauseOfParametrizationFailure = CDeviceJUST868.e_CauseOfParametrizationFailure.GET_STATO_DISPOSITIVO_FALLITA
@@ -1382,7 +1392,8 @@ Partial Public Class frmJUST868_ManageInstall
                     ConsoleMessage(MLString.ml_string(1360, "Esegui reset Finale..."), False, lblStatus)
                     ' Same pattern as the status read: a 1 s wait, then up to three more attempts
                     ' 2 s apart.
-                    If m_oDeviceJUST868.TC_1_6_ResetDevice(daDevice_TimeStamp, 99) = False Then
+                    Dim resetOk As Boolean = m_oDeviceJUST868.TC_1_6_ResetDevice(daDevice_TimeStamp, 99)
+                    If resetOk = False Then
                       CUtils.waitTime(1000)
                       Dim retry As Int32 = 2
 
@@ -1394,8 +1405,10 @@ Partial Public Class frmJUST868_ManageInstall
                         CUtils.waitTime(2000)
 
                       End While
+                      resetOk = ris
+                    End If
 
-
+                    If resetOk = False Then
                       ConsoleMessage(MLString.ml_string(1353, "Esegui reset Finale...ERRORE!"), True, lblStatus)
                       m_boInstallationStatus = False
                       m_CauseOfParametrizationFailure = CDeviceJUST868.e_CauseOfParametrizationFailure.IMPOSSIBILE_ESEGUIRE_RESET
