@@ -74,16 +74,17 @@ Partial Public Class frmJUST868_ManageInstall
 
             ' The file was deleted just above, so OpenOrCreate always starts from an empty file.
             ' Without the delete, a shorter record would leave old bytes at the end.
-            Dim f As System.IO.Stream = System.IO.File.Open(strTotalFilename, System.IO.FileMode.OpenOrCreate)
+            Using f As System.IO.Stream = System.IO.File.Open(strTotalFilename, System.IO.FileMode.OpenOrCreate)
 
-            ' Serializzazione binary formatter
-            Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+                ' Serializzazione binary formatter
+                Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
 
-            '' Serializzazione negli stream
-            formatter.Serialize(f, stDeviceInstallInfo)
+                '' Serializzazione negli stream
+                formatter.Serialize(f, stDeviceInstallInfo)
 
-            '' Chiudo gli stream
-            f.Close()
+                '' Chiudo gli stream
+                f.Close()
+            End Using
 
 			' Reached only after the whole structure was serialized and the stream closed. Any
 			' exception from the name lookup, file access or serialization is logged and yields
@@ -423,16 +424,16 @@ Partial Public Class frmJUST868_ManageInstall
         Dim boRetVal As Boolean
 
         ' The TR points 0, 32, 55, 80 and 110 are the same in every mode; only the TRerr column
-        ' differs. The text passes through Single.Parse and ToString, both of which use the
+        ' differs. Nonzero defaults are parsed with the invariant culture; ToString uses the
         ' current culture.
         Select Case C1comp_TRcorrMode
             Case E_C1CompMode.NONE
                 With Me
                     Me.txtC1_CompsTR_0.Text = Single.Parse("0.0").ToString
-                    Me.txtC1_CompsTR_1.Text = Single.Parse("32.0").ToString
-                    Me.txtC1_CompsTR_2.Text = Single.Parse("55.0").ToString
-                    Me.txtC1_CompsTR_3.Text = Single.Parse("80.0").ToString
-                    Me.txtC1_CompsTR_4.Text = Single.Parse("110.0").ToString
+                    Me.txtC1_CompsTR_1.Text = Single.Parse("32.0", System.Globalization.CultureInfo.InvariantCulture).ToString
+                    Me.txtC1_CompsTR_2.Text = Single.Parse("55.0", System.Globalization.CultureInfo.InvariantCulture).ToString
+                    Me.txtC1_CompsTR_3.Text = Single.Parse("80.0", System.Globalization.CultureInfo.InvariantCulture).ToString
+                    Me.txtC1_CompsTR_4.Text = Single.Parse("110.0", System.Globalization.CultureInfo.InvariantCulture).ToString
                     Me.txtC1_CompsTRerr_0.Text = Single.Parse("0.0").ToString
                     Me.txtC1_CompsTRerr_1.Text = Single.Parse("0.0").ToString
                     Me.txtC1_CompsTRerr_2.Text = Single.Parse("0.0").ToString
@@ -443,29 +444,29 @@ Partial Public Class frmJUST868_ManageInstall
             Case E_C1CompMode.NORMALIZED_1
                 With Me
                     Me.txtC1_CompsTR_0.Text = Single.Parse("0.0").ToString
-                    Me.txtC1_CompsTR_1.Text = Single.Parse("32.0").ToString
-                    Me.txtC1_CompsTR_2.Text = Single.Parse("55.0").ToString
-                    Me.txtC1_CompsTR_3.Text = Single.Parse("80.0").ToString
-                    Me.txtC1_CompsTR_4.Text = Single.Parse("110.0").ToString
-                    Me.txtC1_CompsTRerr_0.Text = Single.Parse("0.018").ToString
-                    Me.txtC1_CompsTRerr_1.Text = Single.Parse("0.018").ToString
+                    Me.txtC1_CompsTR_1.Text = Single.Parse("32.0", System.Globalization.CultureInfo.InvariantCulture).ToString
+                    Me.txtC1_CompsTR_2.Text = Single.Parse("55.0", System.Globalization.CultureInfo.InvariantCulture).ToString
+                    Me.txtC1_CompsTR_3.Text = Single.Parse("80.0", System.Globalization.CultureInfo.InvariantCulture).ToString
+                    Me.txtC1_CompsTR_4.Text = Single.Parse("110.0", System.Globalization.CultureInfo.InvariantCulture).ToString
+                    Me.txtC1_CompsTRerr_0.Text = Single.Parse("0.018", System.Globalization.CultureInfo.InvariantCulture).ToString
+                    Me.txtC1_CompsTRerr_1.Text = Single.Parse("0.018", System.Globalization.CultureInfo.InvariantCulture).ToString
                     Me.txtC1_CompsTRerr_2.Text = Single.Parse("0.00").ToString
-                    Me.txtC1_CompsTRerr_3.Text = Single.Parse("-0.04").ToString
-                    Me.txtC1_CompsTRerr_4.Text = Single.Parse("-0.04").ToString
+                    Me.txtC1_CompsTRerr_3.Text = Single.Parse("-0.04", System.Globalization.CultureInfo.InvariantCulture).ToString
+                    Me.txtC1_CompsTRerr_4.Text = Single.Parse("-0.04", System.Globalization.CultureInfo.InvariantCulture).ToString
                 End With
 
             Case E_C1CompMode.ABSOLUTE_HLK
                 With Me
                     Me.txtC1_CompsTR_0.Text = Single.Parse("0.0").ToString
-                    Me.txtC1_CompsTR_1.Text = Single.Parse("32.0").ToString
-                    Me.txtC1_CompsTR_2.Text = Single.Parse("55.0").ToString
-                    Me.txtC1_CompsTR_3.Text = Single.Parse("80.0").ToString
-                    Me.txtC1_CompsTR_4.Text = Single.Parse("110.0").ToString
-                    Me.txtC1_CompsTRerr_0.Text = Single.Parse("0.3").ToString
-                    Me.txtC1_CompsTRerr_1.Text = Single.Parse("0.3").ToString
+                    Me.txtC1_CompsTR_1.Text = Single.Parse("32.0", System.Globalization.CultureInfo.InvariantCulture).ToString
+                    Me.txtC1_CompsTR_2.Text = Single.Parse("55.0", System.Globalization.CultureInfo.InvariantCulture).ToString
+                    Me.txtC1_CompsTR_3.Text = Single.Parse("80.0", System.Globalization.CultureInfo.InvariantCulture).ToString
+                    Me.txtC1_CompsTR_4.Text = Single.Parse("110.0", System.Globalization.CultureInfo.InvariantCulture).ToString
+                    Me.txtC1_CompsTRerr_0.Text = Single.Parse("0.3", System.Globalization.CultureInfo.InvariantCulture).ToString
+                    Me.txtC1_CompsTRerr_1.Text = Single.Parse("0.3", System.Globalization.CultureInfo.InvariantCulture).ToString
                     Me.txtC1_CompsTRerr_2.Text = Single.Parse("0.0").ToString
-                    Me.txtC1_CompsTRerr_3.Text = Single.Parse("-0.5").ToString
-                    Me.txtC1_CompsTRerr_4.Text = Single.Parse("-0.5").ToString
+                    Me.txtC1_CompsTRerr_3.Text = Single.Parse("-0.5", System.Globalization.CultureInfo.InvariantCulture).ToString
+                    Me.txtC1_CompsTRerr_4.Text = Single.Parse("-0.5", System.Globalization.CultureInfo.InvariantCulture).ToString
                 End With
         End Select
 
