@@ -133,6 +133,8 @@ Partial Public Class frmJUST868_ManageInstall
         Dim zerohours As Integer
         zeroday = 0
         zerohours = 0
+        Dim bDefaultsApplied As Boolean = False
+        Dim au8PrevKey As Byte() = Nothing
 
 
         ' Defaults are written only when all seven schedule fields are zero. A single nonzero
@@ -156,21 +158,33 @@ Partial Public Class frmJUST868_ManageInstall
             m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.u8WMBUSactWeeksOfMonth = 15
             m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.u16WMBUSactMonthsOfYear = 4095
             ' The key is replaced together with the schedule, even if it already held a value.
+            bDefaultsApplied = True
+            au8PrevKey = m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.kau8_WMBUSAESKey
             m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.kau8_WMBUSAESKey = {255, 255, 255, 255, 255, 255, 255, 255, 255, 255, 255, 255, 255, 255, 255, 255}
 
         End If
 
 
-        ' The defaults written above stay in m_stDeviceInstallInfo even when the dialog is
-        ' cancelled. Only OK copies the dialog's result back.
-        Dim dlgWmbusSettings As dlgHcaOmsWmbus = New dlgHcaOmsWmbus(m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2, False)
+        ' The defaults written above are undone when the dialog is cancelled. Only OK copies the
+        ' dialog's result back.
+        Using dlgWmbusSettings As dlgHcaOmsWmbus = New dlgHcaOmsWmbus(m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2, False)
 
-        ' Controls are hidden before ShowDialog so the dialog opens without them.
-        dlgWmbusSettings.HideControls()
-        dlgWmbusSettings.HidePnlHour()
-        If dlgWmbusSettings.ShowDialog = Windows.Forms.DialogResult.OK Then
-            m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2 = dlgWmbusSettings.GetStInfoInstall
-        End If
+            ' Controls are hidden before ShowDialog so the dialog opens without them.
+            dlgWmbusSettings.HideControls()
+            dlgWmbusSettings.HidePnlHour()
+            If dlgWmbusSettings.ShowDialog = Windows.Forms.DialogResult.OK Then
+                m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2 = dlgWmbusSettings.GetStInfoInstall
+            ElseIf bDefaultsApplied Then
+                m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.u8WMBUSWorkMode = 0
+                m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.u8WMBUSstartHour = 0
+                m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.u8WMBUSendHour = 0
+                m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.u8WMBUSTxSecDelay = 0
+                m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.u8WMBUSactDaysOfWeek = 0
+                m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.u8WMBUSactWeeksOfMonth = 0
+                m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.u16WMBUSactMonthsOfYear = 0
+                m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.kau8_WMBUSAESKey = au8PrevKey
+            End If
+        End Using
 
 
     End Sub
