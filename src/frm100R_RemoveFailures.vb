@@ -65,9 +65,9 @@ Public Class frm100R_RemoveFailures
 
 
         DevMgr.CheckArchiveFolders()
-        m_CurrentLogFile = IO.Path.Combine(DefaultDataFolder, "log_" & m_CurrentSession.ToString("0000") & "_" & GetCurrentDate.ToString("yyyyMMdd_hhmss") & ".log")
+        m_CurrentLogFile = IO.Path.Combine(DefaultDataFolder, "log_" & m_CurrentSession.ToString("0000") & "_" & GetCurrentDate.ToString("yyyyMMdd_HHmmss") & ".log")
         If IO.File.Exists(m_CurrentLogFile) Then
-            m_CurrentLogFile = m_CurrentLogFile & GetCurrentDate.ToString("2.yyyyMMdd_hhmss") & ".log"
+            m_CurrentLogFile = m_CurrentLogFile & GetCurrentDate.ToString("2.yyyyMMdd_HHmmss") & ".log"
             IO.File.Delete(m_CurrentLogFile)
         End If
 
@@ -536,9 +536,9 @@ Public Class frm100R_RemoveFailures
         If Not IO.Directory.Exists(DefaultDataFolder) Then
             IO.Directory.CreateDirectory(DefaultDataFolder)
         End If
-        m_CurrentLogFile = IO.Path.Combine(DefaultDataFolder, "log_" & m_CurrentSession.ToString("0000") & "_" & GetCurrentDate.ToString("yyyyMMdd_hhmss") & ".log")
+        m_CurrentLogFile = IO.Path.Combine(DefaultDataFolder, "log_" & m_CurrentSession.ToString("0000") & "_" & GetCurrentDate.ToString("yyyyMMdd_HHmmss") & ".log")
         If IO.File.Exists(m_CurrentLogFile) Then
-            m_CurrentLogFile = m_CurrentLogFile & GetCurrentDate.ToString("2.yyyyMMdd_hhmss") & ".log"
+            m_CurrentLogFile = m_CurrentLogFile & GetCurrentDate.ToString("2.yyyyMMdd_HHmmss") & ".log"
             IO.File.Delete(m_CurrentLogFile)
         End If
 

@@ -523,21 +523,20 @@ Partial Public Class frmJUST868_ManageInstall
                 IO.Directory.CreateDirectory(DefaultDataFolder)
             End If
 
-            ' Session 12 gives "log_0012_" plus the timestamp. In "hhmss", hh is a 12-hour clock
-            ' and m an unpadded minute, so 15:05:07 and 03:05:07 both give "03507". The session
-            ' number is what keeps names apart.
+            ' Session 12 gives "log_0012_" plus the timestamp, on a 24-hour clock: 15:05:07 gives
+            ' "150507".
             Me.m_CurrentLogFile = IO.Path.Combine(DefaultDataFolder, _
                                                   "log_" & _
                                                   m_CurrentSession.ToString("0000") & _
                                                   "_" & _
-                                                  Now.ToString("yyyyMMdd_hhmss") & _
+                                                  Now.ToString("yyyyMMdd_HHmmss") & _
                                                   ".log")
 
             'In case file exist (very rare case)
             If IO.File.Exists(m_CurrentLogFile) Then
                 ' On a name collision, "2." plus a second timestamp and ".log" are appended to the
                 ' full first name. The existing file at the first name is not touched.
-                Me.m_CurrentLogFile = m_CurrentLogFile & Now.ToString("2.yyyyMMdd_hhmss") & ".log"
+                Me.m_CurrentLogFile = m_CurrentLogFile & Now.ToString("2.yyyyMMdd_HHmmss") & ".log"
                 IO.File.Delete(m_CurrentLogFile)
             End If
             ELSALIN_globals.g_CTraceLog.SetLogFilename = m_CurrentLogFile

@@ -221,9 +221,9 @@ Partial Public Class frmJUST868_ManageRead
 
         ' ToString("0000") pads the session number to four digits, so session 42 gives
         ' "log_0042_". From 10000 on, the number simply grows to five digits.
-        m_CurrentLogFile = System.IO.Path.Combine(DefaultDataFolder, "log_" + m_CurrentSession.ToString("0000") + "_" + GetCurrentDate.ToString("yyyyMMdd_hhmss") + ".log")
+        m_CurrentLogFile = System.IO.Path.Combine(DefaultDataFolder, "log_" + m_CurrentSession.ToString("0000") + "_" + GetCurrentDate.ToString("yyyyMMdd_HHmmss") + ".log")
         If (System.IO.File.Exists(m_CurrentLogFile)) Then
-            m_CurrentLogFile = m_CurrentLogFile + GetCurrentDate.ToString("2.yyyyMMdd_hhmss") & ".log"
+            m_CurrentLogFile = m_CurrentLogFile + GetCurrentDate.ToString("2.yyyyMMdd_HHmmss") & ".log"
             System.IO.File.Delete(m_CurrentLogFile)
         End If
 
@@ -289,9 +289,9 @@ Partial Public Class frmJUST868_ManageRead
         CRegistry.SetValue(CRegistry.ERegistry.CurrentSession, m_CurrentSession.ToString)
         oCRTUDeviceManager.CheckArchiveFolders()
 
-        m_CurrentLogFile = System.IO.Path.Combine(DefaultDataFolder, "log_" + m_CurrentSession.ToString("0000") + "_" + GetCurrentDate.ToString("yyyyMMdd_hhmss") + ".log")
+        m_CurrentLogFile = System.IO.Path.Combine(DefaultDataFolder, "log_" + m_CurrentSession.ToString("0000") + "_" + GetCurrentDate.ToString("yyyyMMdd_HHmmss") + ".log")
         If (System.IO.File.Exists(m_CurrentLogFile)) Then
-            m_CurrentLogFile = m_CurrentLogFile + GetCurrentDate.ToString("2.yyyyMMdd_hhmss") & ".log"
+            m_CurrentLogFile = m_CurrentLogFile + GetCurrentDate.ToString("2.yyyyMMdd_HHmmss") & ".log"
             System.IO.File.Delete(m_CurrentLogFile)
         End If
 

@@ -95,11 +95,11 @@ Partial Public Class frmJUST868_ManageRead
         '' Check all archive folders
         CRtuDevMng.CheckArchiveFolders()
         '' Read or set the log file name
-        m_CurrentLogFile = IO.Path.Combine(DefaultDataFolder, "log_" & m_CurrentSession.ToString("0000") & "_" & GetCurrentDate().ToString("yyyyMMdd_hhmss") & ".log")
+        m_CurrentLogFile = IO.Path.Combine(DefaultDataFolder, "log_" & m_CurrentSession.ToString("0000") & "_" & GetCurrentDate().ToString("yyyyMMdd_HHmmss") & ".log")
         If IO.File.Exists(m_CurrentLogFile) Then
             ' The new name keeps the whole first name and appends a second date part, so it cannot
             ' equal the existing file.
-            m_CurrentLogFile = m_CurrentLogFile & GetCurrentDate().ToString("2.yyyyMMdd_hhmss") & ".log"
+            m_CurrentLogFile = m_CurrentLogFile & GetCurrentDate().ToString("2.yyyyMMdd_HHmmss") & ".log"
             IO.File.Delete(m_CurrentLogFile)
         End If
         ' The shared trace log is pointed at this session's file before logging is switched on, so
@@ -732,9 +732,9 @@ Partial Public Class frmJUST868_ManageRead
         '' Check all archive folders
         CRtuDevMng.CheckArchiveFolders()
         '' Read or set the log file name
-        m_CurrentLogFile = IO.Path.Combine(DefaultDataFolder, "log_" & m_CurrentSession.ToString("0000") & "_" & GetCurrentDate().ToString("yyyyMMdd_hhmss") & ".log")
+        m_CurrentLogFile = IO.Path.Combine(DefaultDataFolder, "log_" & m_CurrentSession.ToString("0000") & "_" & GetCurrentDate().ToString("yyyyMMdd_HHmmss") & ".log")
         If IO.File.Exists(m_CurrentLogFile) Then
-            m_CurrentLogFile = m_CurrentLogFile & GetCurrentDate().ToString("2.yyyyMMdd_hhmss") & ".log"
+            m_CurrentLogFile = m_CurrentLogFile & GetCurrentDate().ToString("2.yyyyMMdd_HHmmss") & ".log"
             IO.File.Delete(m_CurrentLogFile)
         End If
         ELSALIN_globals.g_CTraceLog.SetLogFilename = m_CurrentLogFile
