@@ -337,12 +337,12 @@ Partial Public Class frmJUST868_ManageRead
             Dim dtRitorno As Date = Date.MinValue
             Dim dtResetOld As Date
             ' Month must be 1-12 and day 1-31 before the reset date is built; outside that range
-            ' both results stay Date.MinValue. A valid day can still fail to exist in the device's
-            ' year (day 31 in a 30-day month), and the Date constructor then throws.
+            ' both results stay Date.MinValue. A day past the end of that month in the device's year
+            ' (29/02 in a non-leap year, day 31 in a 30-day month) is taken as the month's last day.
             If Me.m_stDeviceInfoRead.stConfiguration.stConfig.ESE_M > 0 And Me.m_stDeviceInfoRead.stConfiguration.stConfig.ESE_M < 13 And Me.m_stDeviceInfoRead.stConfiguration.stConfig.ESE_G > 0 And Me.m_stDeviceInfoRead.stConfiguration.stConfig.ESE_G < 32 Then
                 '' La data ricostruita da giusto è nel formato mm/dd
 
-                dtResetOld = New Date(Me.m_stDeviceInfoRead.daDeviceTimestamp.Year, Me.m_stDeviceInfoRead.stConfiguration.stConfig.ESE_M, Me.m_stDeviceInfoRead.stConfiguration.stConfig.ESE_G, 12, 0, 0)
+                dtResetOld = New Date(Me.m_stDeviceInfoRead.daDeviceTimestamp.Year, Me.m_stDeviceInfoRead.stConfiguration.stConfig.ESE_M, Math.Min(CInt(Me.m_stDeviceInfoRead.stConfiguration.stConfig.ESE_G), Date.DaysInMonth(Me.m_stDeviceInfoRead.daDeviceTimestamp.Year, Me.m_stDeviceInfoRead.stConfiguration.stConfig.ESE_M)), 12, 0, 0)
                 ' The reset day is shifted by the gap between the PC execution time and the device
                 ' clock. If the device clock is 90 minutes behind, a reset at 12:00 becomes 13:30.
                 Dim stDeltaElapsed As TimeSpan = Me.m_stDeviceInfoRead.daExecutionDate.Subtract(Me.m_stDeviceInfoRead.daDeviceTimestamp)
@@ -440,9 +440,9 @@ Partial Public Class frmJUST868_ManageRead
         Get
             '' Recupera il valore delle durata del periodo giornaliero espresso in giorni che 
             '' specifica il periodo contrattuale in cui le previsioni di temperatura giornaliere conservano la loro validità
-            If IsNothing(Me.DeviceResetDate) Then
+            If Me.DeviceResetDate = Date.MinValue Then
                 ' DeviceResetDate is Date.MinValue when the device month or day is invalid, so the
-                ' day returned is then 1.
+                ' day returned is then 0.
                 Return 0
             Else
                 Return Me.DeviceResetDate.Day
@@ -452,8 +452,8 @@ Partial Public Class frmJUST868_ManageRead
     '' Extract the information about the Month in which the reset period is
     Public ReadOnly Property Heater_ChangePeriodMonth() As Integer
         Get
-            If IsNothing(Me.DeviceResetDate) Then
-                ' For the same reason, an invalid reset date gives month 1 here.
+            If Me.DeviceResetDate = Date.MinValue Then
+                ' For the same reason, an invalid reset date gives month 0 here.
                 Return 0
             Else
                 Return Me.DeviceResetDate.Month
@@ -668,7 +668,8 @@ Partial Public Class frmJUST868_ManageRead
             End If
         Else
             ' Any other Tag means a read is running. The close then requests a stop of the current
-            ' action and marks the stop as the user's.
+            ' action, marks the stop as the user's and keeps the form open.
+            e.Cancel = True
             Me.buttExecute.Tag = "Start"
             '' Azzero la variabile di stato lettura
             Me.m_boReadStatus = False
