@@ -180,7 +180,9 @@ Partial Public Class frmJUST868_ManageRead
         ttssbConnectionStatus.Text = m_CInterface.ConnectionStatus.ToString
         ' While disconnected, the port, PAN and channel fields are cleared instead of showing
         ' stale values.
+        Dim oldStatusImage As System.Drawing.Image = ttssbConnectionStatus.Image
         If Not m_CInterface.IsConnetted Then
+            ttssbConnectionStatus.Image = My.Resources.not_connected.ToBitmap
             ttssbCOMMport.Text = ""
             ttssbPAN.Text = ""
             ttssbCH.Text = ""
@@ -200,6 +202,7 @@ Partial Public Class frmJUST868_ManageRead
             '*** CH device 
             ttssbCH.Text = "CH: " & "0x" & m_CInterface.CurrentChannel.ToString("X2")
         End If
+        If Not IsNothing(oldStatusImage) Then oldStatusImage.Dispose()
         '*** imposto data
         tlslblTimestamp.Text = GetCurrentDate.ToString()
     End Sub
@@ -540,6 +543,7 @@ Partial Public Class frmJUST868_ManageRead
                     txtWarningMsg &= MLString.ml_string(1773, "Scollegare la chiavetta e ripetere l'operazione") & vbCrLf
                     MessageBox.Show(txtWarningMsg, m_ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     ConsoleMessage(txtWarningMsg, False, Nothing)
+                    m_CInterface.Execute_CloseConnection(True, False)
                     m_GIUSTO_READ_PROCEDURE_CommunicationError = -2
                     Return False
                 End If
@@ -586,6 +590,7 @@ Partial Public Class frmJUST868_ManageRead
             Return boReturnValue
         Catch ex As Exception
             g_CTraceLog.TraceException(ex, True)
+            If Not IsNothing(m_CInterface) Then m_CInterface.Execute_CloseConnection(True, False)
             Return boReturnValue
         Finally
             ' This block runs on every exit from the method, including the early returns after a
