@@ -25,6 +25,7 @@ Partial Public Class frmJUST868_ManageRead
     Dim m_dtJUST_config As New DataTable
     Dim m_boForceInterface As Boolean = False
     Dim m_boNotRealign As Boolean = False
+    Dim m_boNotRealignByCaller As Boolean = False
     Dim m_boHideInternalMessages As Boolean = False
     Dim m_stopByUser As Boolean = False
     ''' <summary>
@@ -65,6 +66,7 @@ Partial Public Class frmJUST868_ManageRead
     Public WriteOnly Property NotRealign() As Boolean
         Set(ByVal value As Boolean)
             m_boNotRealign = value
+            m_boNotRealignByCaller = value
         End Set
     End Property
 

@@ -77,6 +77,7 @@ Partial Public Class frmJUST868_ManageRead
         ELSALIN_globals.g_MODE_DEBUG = MODE_DEBUG
         ELSALIN_globals.g_MODE_SUPERUSER = MODE_SUPERUSER
         m_boNotRealign = boNotRealign
+        m_boNotRealignByCaller = boNotRealign
 
         '' Crea l'interfaccia con le modalità correnti
         m_CInterface = New CInterfaces(g_MODE_SUPERUSER, g_MODE_DEBUG, e_BRAND.SAVE_ENERGY.ToString, False)

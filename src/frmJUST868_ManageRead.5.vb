@@ -230,6 +230,8 @@ Partial Public Class frmJUST868_ManageRead
         stJUST868InfoRead.WOR = stStatus.u16NumberOfInvalidWakeUpfromWOR + stStatus.u16NumberOfWakeFromWOR
         lblDownloadStatus.Text = "100 %"
         Dim boFailureRealigned As Boolean
+        ' Each read starts from the caller's setting.
+        m_boNotRealign = m_boNotRealignByCaller
         ' Once m_boNotRealign is set, this test is skipped. With a zero CBIT the failures count as
         ' realigned.
         If Not m_boNotRealign Then
@@ -269,7 +271,7 @@ Partial Public Class frmJUST868_ManageRead
             End If
             Return False
         End If
-        m_boNotRealign = boWasFailureRealigned Or g_MODE_DEBUG
+        m_boNotRealign = m_boNotRealign Or g_MODE_DEBUG
         If m_AllowDateWhenDeviationIsToBig Then
             ConsoleMessage(MLString.ml_string(1398, "Verifica data nel dispositivo..."), False, lblStatus, False, Nothing)
             ' The clock is written only when the deviation exceeds m_NumberOfMinsToChangeDate and
@@ -334,7 +336,7 @@ Partial Public Class frmJUST868_ManageRead
             End If
         Else
             stJUST868InfoRead.stDebugFailureNotReAligned.boPresent = False
-            stJUST868InfoRead.stDebugFailureNotReAligned.stFailures = stFailure
+            stJUST868InfoRead.stDebugFailureNotReAligned.stFailures = Nothing
         End If
 
         Dim stTM50 As CDeviceJUST868.t_JUST868_TM50_MeasureStatus
