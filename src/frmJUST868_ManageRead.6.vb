@@ -471,7 +471,10 @@ Partial Public Class frmJUST868_ManageRead
             GroupBox12.Location = New Point(GroupBox12.Location.X, GroupBox12.Location.Y - ToolStrip1.Height - (chkClearFailure.Height + 5))
 
 
-            GIUSTO_OpenFileRead(filename, m_stDeviceInfoRead)
+            If Not GIUSTO_OpenFileRead(filename, m_stDeviceInfoRead) Then
+                System.Windows.Forms.MessageBox.Show(ml_string(1053, "Impossibile caricare il file"), m_ApplicationName)
+                Return False
+            End If
             UpdatePannelFromStruct(filename)
 
             ' The failure icon appears when the last failure record reports a failure or CBIT is
@@ -680,7 +683,7 @@ Partial Public Class frmJUST868_ManageRead
 
             daInstallDate = ConvertInstallDateStringToDate(stJUSTInfoRead.stConfiguration.stConfig.INST_DATE)
 
-            If IsNothing(daInstallDate) Then
+            If daInstallDate = Nothing Then
                 daInstallDate = Now
             End If
             If stJUSTInfoRead.stStatus.stStatusJUST868.u8ApplicationState <> CDeviceJUST868.e_OPERATIVE_MODES.UNPARAMETRIZED AndAlso stJUSTInfoRead.stStatus.stStatusJUST868.u8ApplicationState <> CDeviceJUST868.e_OPERATIVE_MODES.UNIT_SCALE Then
