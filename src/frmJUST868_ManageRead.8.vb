@@ -122,9 +122,9 @@ Partial Public Class frmJUST868_ManageRead
             ' Create a worksheet.
             oEx.AddWorksheet("Lettura_" & DeviceModel & "_SN_" & SerialNumber, dt, False)
             oEx.Close()
-            ' The text file goes next to the sheet. Every ".xls" in the path is replaced with
+            ' The text file goes next to the sheet. Only the file's extension is replaced with
             ' ".txt".
-            WriteCSV(m_stDeviceInfoRead, sFileName.Replace(".xls", ".txt"))
+            WriteCSV(m_stDeviceInfoRead, IO.Path.ChangeExtension(sFileName, ".txt"))
 
             ' Only Yes opens the sheet. No and Cancel both leave it closed.
             If (System.Windows.Forms.MessageBox.Show(ml_string(1131, "Aprire il File? "), m_ApplicationName, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes) Then
@@ -263,6 +263,7 @@ Partial Public Class frmJUST868_ManageRead
     Private Sub lklViewWMbusConfigurazion_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lklViewWMbusConfigurazion.LinkClicked
         Dim dlgConfiguration As New dlgHcaOmsWmbus(m_stDeviceInfoRead.stConfiguration.stConfig.GIUSTO_100N2, True)
         dlgConfiguration.ShowDialog()
+        dlgConfiguration.Dispose()
     End Sub
 
 End Class
