@@ -369,8 +369,9 @@ Public Class frmJUST868_ShowHistory
             stEOMList = m_stDeviceInfoRead.stMisure.ListOfMontlyMeasures
         End If
         ' The dialog is modal and gets the list chosen by m_boNotRealign.
-        Dim dlg As New dlgEndPeriodTable(stEOMList, "Fine mese")
-        dlg.ShowDialog()
+        Using dlg As New dlgEndPeriodTable(stEOMList, "Fine mese")
+            dlg.ShowDialog()
+        End Using
 
     End Sub
 

@@ -118,7 +118,8 @@ Public Class ReadViewsTests
             Dim f = ReadDevice(d, "00012345", "A1B2", False)
             Dim daily = StandInDaily("00012345")
             Dim cells As New Dictionary(Of Date, DataGridViewCell)
-            Dim periods As New List(Of String), eom As New List(Of DataGridViewRow)
+            ' The end-of-period table is disposed when it closes: its rows are read while it is open.
+            Dim periods As New List(Of String), eom As New List(Of Tuple(Of String, Date, Integer, Drawing.Color))
             d.OnDialog = Sub(v)
                              If TypeOf v Is frmJUST868_ShowHistory Then
                                  Dim h = DirectCast(v, frmJUST868_ShowHistory)
@@ -136,7 +137,9 @@ Public Class ReadViewsTests
                                                    v.Close()
                                                End Sub)
                              Else
-                                 eom.AddRange(DirectCast(v, dlgEndPeriodTable).dgvEndPeriod.Rows.Cast(Of DataGridViewRow))
+                                 eom.AddRange(DirectCast(v, dlgEndPeriodTable).dgvEndPeriod.Rows.Cast(Of DataGridViewRow).Select(
+                                              Function(r) Tuple.Create(CStr(r.Cells("dgvcEndPeriodType").Value), CDate(r.Cells("dgcvData").Value),
+                                                                       CInt(r.Cells("dgvcMeasureValue").Value), r.DefaultCellStyle.BackColor)))
                                  v.Close()
                              End If
                          End Sub
@@ -159,11 +162,11 @@ Public Class ReadViewsTests
                           "Cambio periodo: " & New Date(2025, 5, 31).ToShortDateString & " Consumo:968",
                           "Cambio periodo: " & New Date(2024, 5, 31).ToShortDateString & " Consumo:974", "31/05"}, periods.ToArray)
             ' End-of-period table: the four period changes highlighted, the month ends with the [monthly] values.
-            Dim ends = eom.Where(Function(r) CStr(r.Cells("dgvcEndPeriodType").Value) = "END_PERIOD_CALENDAR").ToList
+            Dim ends = eom.Where(Function(r) r.Item1 = "END_PERIOD_CALENDAR").ToList
             Assert.Equal({"2026-05-31 968", "2025-05-31 968", "2024-05-31 974", "2023-05-31 968"},
-                         ends.Select(Function(r) CDate(r.Cells("dgcvData").Value).ToString("yyyy-MM-dd") & " " & CStr(r.Cells("dgvcMeasureValue").Value)).ToArray)
-            Assert.All(ends, Sub(r) Assert.Equal(Drawing.Color.DarkKhaki, r.DefaultCellStyle.BackColor))
-            Dim months = eom.Except(ends).ToDictionary(Function(r) CDate(r.Cells("dgcvData").Value), Function(r) CInt(r.Cells("dgvcMeasureValue").Value))
+                         ends.Select(Function(r) r.Item2.ToString("yyyy-MM-dd") & " " & r.Item3.ToString).ToArray)
+            Assert.All(ends, Sub(r) Assert.Equal(Drawing.Color.DarkKhaki, r.Item4))
+            Dim months = eom.Except(ends).ToDictionary(Function(r) r.Item2, Function(r) r.Item3)
             Assert.Equal(937, months(New Date(2026, 4, 30)))
             Assert.Equal(759, months(New Date(2024, 2, 29)))
             Assert.Equal(182, months(New Date(2026, 11, 30)))
