@@ -199,6 +199,8 @@ Public Class frmJUST868_showConfig
             Next
             grid.Refresh()
 
+            Return True
+
         Catch ex As Exception
             ' Any exception is swallowed and reported only as False, with no message.
             Return False
