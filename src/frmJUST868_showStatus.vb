@@ -152,7 +152,7 @@ Public Class frmJUST868_showStatus
                     If (SEUTILS.CUtils.ConvertTMTCTimeStampToDate2(stFailure.stFailures(idx).stTime, datatime_TMTC_Data)) Then
                         oDatarow("Date") = datatime_TMTC_Data.ToString
                     Else
-                        oDatarow("Date") = "invalid date"
+                        oDatarow("Date") = DBNull.Value
                     End If
                     ' Icon rule: code 0 shows the OK icon, any code with bit 0x10 set shows the
                     ' error icon (for example 0x0012), and any other code shows the alert icon
@@ -235,6 +235,7 @@ Public Class frmJUST868_showStatus
         Catch ex As Exception
             Return False
         End Try
+        Return True
 
 
     End Function
