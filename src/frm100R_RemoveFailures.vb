@@ -621,7 +621,9 @@ Public Class frm100R_RemoveFailures
         Else
             Me.ttssbConnectionStatus.Text = Me.m_CInterface.ConnectionStatus.ToString
 
+            Dim oldStatusImage As System.Drawing.Image = Me.ttssbConnectionStatus.Image
             If Not Me.m_CInterface.IsConnetted Then
+                Me.ttssbConnectionStatus.Image = My.Resources.not_connected.ToBitmap
                 Me.ttssbCOMMport.Text = ""
                 Me.ttssbPAN.Text = ""
                 Me.ttssbCH.Text = ""
@@ -664,6 +666,7 @@ Public Class frm100R_RemoveFailures
                 Me.tlslblTimestamp.Text = GetCurrentDate.ToString
 
             End If
+            If Not IsNothing(oldStatusImage) Then oldStatusImage.Dispose()
         End If
 
 
@@ -852,6 +855,7 @@ Public Class frm100R_RemoveFailures
                     msgStrnErrMec = msgStrnErrMec & MLString.ml_string(1195, "Scollegare la chiavetta e ripetere l'operazione") & vbCrLf
                     MessageBox.Show(msgStrnErrMec, Me.m_ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Me.ConsoleMessage(msgStrnErrMec, False, Nothing)
+                    Me.m_CInterface.Execute_CloseConnection(True, False)
                     Return False
                 End If
 
@@ -882,6 +886,7 @@ Public Class frm100R_RemoveFailures
 
         Catch ex As Exception
             g_CTraceLog.TraceException(ex, True)
+            If Not IsNothing(Me.m_CInterface) Then Call m_CInterface.Execute_CloseConnection(True, False)
             Return boStatus
 
         Finally
