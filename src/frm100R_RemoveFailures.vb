@@ -1512,19 +1512,19 @@ Public Class frm100R_RemoveFailures
 
             filename = IO.Path.Combine(DefaultDataFolder, filename)
             If IO.File.Exists(filename) Then IO.File.Delete(filename)
-            Dim fileS As System.IO.FileStream = System.IO.File.Open(filename, IO.FileMode.OpenOrCreate)
-            Dim binary As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
-            binary.Serialize(fileS, stDeviceInstallInfo)
-            fileS.Close()
+            Using fileS As System.IO.FileStream = System.IO.File.Open(filename, IO.FileMode.OpenOrCreate)
+                Dim binary As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                binary.Serialize(fileS, stDeviceInstallInfo)
+            End Using
 
             If Not Trim(Me.OptionalFilename) = "" Then
                 Dim localFilename As New IO.FileInfo(Me.OptionalFilename)
                 filename = Me.OptionalFilename & "." & "gClr"
                 If IO.File.Exists(filename) Then IO.File.Delete(filename)
-                fileS = System.IO.File.Open(filename, IO.FileMode.OpenOrCreate)
-                Dim binaryM As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
-                binaryM.Serialize(fileS, stDeviceInstallInfo)
-                fileS.Close()
+                Using fileS As System.IO.FileStream = System.IO.File.Open(filename, IO.FileMode.OpenOrCreate)
+                    Dim binaryM As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                    binaryM.Serialize(fileS, stDeviceInstallInfo)
+                End Using
             End If
             Return True
         Catch ex As Exception
@@ -1849,15 +1849,15 @@ Public Class frm100R_RemoveFailures
     Private Function GIUSTO_OpenFileRead(ByVal filename As String, ByRef stDeviceInfoRead As CDeviceJUST868.t_JUST868_INFO_READ) As Boolean
 
         Try
-            Dim fileS As System.IO.FileStream = System.IO.File.Open(filename, IO.FileMode.Open)
-            Dim binary As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+            Using fileS As System.IO.FileStream = System.IO.File.Open(filename, IO.FileMode.Open)
+                Dim binary As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
 
-            If Not IO.File.Exists(filename) Then
-                Return False
-            Else
-                stDeviceInfoRead = binary.Deserialize(fileS)
-                fileS.Close()
-            End If
+                If Not IO.File.Exists(filename) Then
+                    Return False
+                Else
+                    stDeviceInfoRead = binary.Deserialize(fileS)
+                End If
+            End Using
             m_oDeviceJUST868 = New CDeviceJUST868(stDeviceInfoRead.stDeviceDescriptor)
             If stDeviceInfoRead.stConfiguration.boPreset Then
                 m_oDeviceJUST868.ConvertByteArray_TO_CONFIGTABLE(stDeviceInfoRead.stDeviceDescriptor, _

@@ -89,14 +89,14 @@ Partial Public Class frmJUST868_ManageRead
 
             End If
 
-            Dim oStream As FileStream = File.Open(filename, FileMode.OpenOrCreate)
+            Using oStream As FileStream = File.Open(filename, FileMode.OpenOrCreate)
 
-            Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
 
-            formatter.Serialize(oStream, stDeviceInstallInfo)
+                formatter.Serialize(oStream, stDeviceInstallInfo)
 
 
-            oStream.Close()
+            End Using
 
 
             ' WriteCSV shows its own errors in a message box, so a failed report does not change
@@ -120,14 +120,14 @@ Partial Public Class frmJUST868_ManageRead
                     System.IO.File.Delete(filename)
                 End If
 
-                oStream = File.Open(filename, FileMode.OpenOrCreate)
+                Using oStream As FileStream = File.Open(filename, FileMode.OpenOrCreate)
 
-                Dim formatter2 As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                    Dim formatter2 As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
 
-                formatter2.Serialize(oStream, stDeviceInstallInfo)
+                    formatter2.Serialize(oStream, stDeviceInstallInfo)
 
 
-                oStream.Close()
+                End Using
             End If
             Return True
         Catch ex As Exception

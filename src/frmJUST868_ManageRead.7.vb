@@ -307,16 +307,16 @@ Partial Public Class frmJUST868_ManageRead
     Private Function GIUSTO_OpenFileRead(ByVal filename As String, ByRef stDeviceInfoRead As CDeviceJUST868.t_JUST868_INFO_READ) As Boolean
 
         Try
-            Dim ReadFileStream As FileStream = File.Open(filename, FileMode.Open)
-            Dim BinaryFrmtR As New BinaryFormatter
+            Using ReadFileStream As FileStream = File.Open(filename, FileMode.Open)
+                Dim BinaryFrmtR As New BinaryFormatter
 
-            If Not File.Exists(filename) Then
-                Return False
-            End If
+                If Not File.Exists(filename) Then
+                    Return False
+                End If
 
-            stDeviceInfoRead = CType(BinaryFrmtR.Deserialize(ReadFileStream), CDeviceJUST868.t_JUST868_INFO_READ)
+                stDeviceInfoRead = CType(BinaryFrmtR.Deserialize(ReadFileStream), CDeviceJUST868.t_JUST868_INFO_READ)
 
-            ReadFileStream.Close()
+            End Using
 
             RealignStructure(stDeviceInfoRead)
 
