@@ -1887,6 +1887,7 @@ Public Class frm100R_RemoveFailures
         Try
             Dim filenameDsr = filename & " - " & CSeCommons.CDevice.GetModelNameFromDTF(Me.m_stDeviceInfoRead.stDeviceDescriptor.DeviceFamily, Me.m_stDeviceInfoRead.stDeviceDescriptor.DeviceType, Me.m_stDeviceInfoRead.stDeviceDescriptor.DeviceModel, CSeCommons.CDevice.brand.UNDEF)
             filenameDsr = filenameDsr & " - SN " & Me.m_stDeviceInfoRead.stDeviceDescriptor.SerialNumber
+            If Me.Text.IndexOf(" File: ") >= 0 Then Me.Text = Me.Text.Substring(0, Me.Text.IndexOf(" File: "))
             Me.Text = Me.Text & " File: " & filenameDsr
             Call PopulateDevicePannel(Me.m_stDeviceInfoRead.stDeviceDescriptor)
             Me.txtWORSerialNumber.Text = Me.m_stDeviceInfoRead.stDeviceDescriptor.SerialNumber

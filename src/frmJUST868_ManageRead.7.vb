@@ -547,6 +547,7 @@ Partial Public Class frmJUST868_ManageRead
 
             strInfo = filename & " - " & CSeCommons.CDevice.GetModelNameFromDTF(m_stDeviceInfoRead.stDeviceDescriptor.DeviceFamily, m_stDeviceInfoRead.stDeviceDescriptor.DeviceType, m_stDeviceInfoRead.stDeviceDescriptor.DeviceModel, m_Brand)
             strInfo = strInfo & " - SN " & m_stDeviceInfoRead.stDeviceDescriptor.SerialNumber
+            If Me.Text.IndexOf(" File: ") >= 0 Then Me.Text = Me.Text.Substring(0, Me.Text.IndexOf(" File: "))
             Me.Text = Me.Text & " File: " & strInfo
             lblDeviceReadFileInfo.Text = strInfo
 
@@ -616,6 +617,7 @@ Partial Public Class frmJUST868_ManageRead
 
             strInfo = CSeCommons.CDevice.GetModelNameFromDTF(m_stDeviceInfoRead.stDeviceDescriptor.DeviceFamily, m_stDeviceInfoRead.stDeviceDescriptor.DeviceType, m_stDeviceInfoRead.stDeviceDescriptor.DeviceModel, m_Brand)
             strInfo = strInfo & " - SN " & m_stDeviceInfoRead.stDeviceDescriptor.SerialNumber
+            If Me.Text.IndexOf(" File: ") >= 0 Then Me.Text = Me.Text.Substring(0, Me.Text.IndexOf(" File: "))
             Me.Text = Me.Text & " File: " & strInfo
             lblDeviceReadFileInfo.Text = strInfo
 
