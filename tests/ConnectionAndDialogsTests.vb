@@ -83,6 +83,12 @@ Public Class ConnectionAndDialogsTests
                                           For Each c As Control In seen.Controls
                                               If c.Name.StartsWith("lbl") AndAlso c.Font.Bold Then bold.Add(c.Name)
                                           Next
+                                          ' Clearing the box clears the bold labels.
+                                          seen.txtErrorCode.Text = ""
+                                          For Each c As Control In seen.Controls
+                                              If c.Name.StartsWith("lbl") AndAlso c.Font.Bold Then bold.Add("after clear " & c.Name)
+                                          Next
+                                          seen.txtErrorCode.Text = "0005"
                                           seen.buttShowList.PerformClick()
                                           seen.buttClose.PerformClick()
                                       End Sub)

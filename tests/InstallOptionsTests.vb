@@ -78,57 +78,64 @@ Public Class InstallOptionsTests
     ' presses the compute button; each mode also goes into the install data.
     <Fact>
     Public Sub C1_compensation_modes_compute_zeros_normalized_values_or_copies()
-        Using d As New DialogAnswerer
-            Dim f As frmJUST868_ManageInstall = NewInstallForm()
-            f.AllowEdit = True
-            d.Ignore(f)
-            f.Show()
-            f.tlbuttEdit.PerformClick()
-            Dim trErr() As TextBox = {f.txtC1_CompsTRerr_0, f.txtC1_CompsTRerr_1, f.txtC1_CompsTRerr_2, f.txtC1_CompsTRerr_3, f.txtC1_CompsTRerr_4}
-            Dim outs() As TextBox = {f.txtC1_CompsTRerrInput_0, f.txtC1_CompsTRerrInput_1, f.txtC1_CompsTRerrInput_2, f.txtC1_CompsTRerrInput_3, f.txtC1_CompsTRerrInput_4}
-            Dim typed() As Double = {0.02, 0.01, 0, -0.03, -0.05}
-            Dim enter = Sub()
-                            For i As Integer = 0 To 4
-                                trErr(i).Text = typed(i).ToString
-                            Next
-                        End Sub
-            f.txtRadiator_Kq60.Text = "850"
-            f.txtRadiator_EXP.Text = "1.25"
-            f.txtRadiator_Kc1.Text = "1.5"
+        ' Under the operators' culture, with a decimal comma, the modes' defaults keep their value.
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("it-IT")
+        Try
+            Using d As New DialogAnswerer
+                Dim f As frmJUST868_ManageInstall = NewInstallForm()
+                f.AllowEdit = True
+                d.Ignore(f)
+                f.Show()
+                f.tlbuttEdit.PerformClick()
+                Dim trErr() As TextBox = {f.txtC1_CompsTRerr_0, f.txtC1_CompsTRerr_1, f.txtC1_CompsTRerr_2, f.txtC1_CompsTRerr_3, f.txtC1_CompsTRerr_4}
+                Dim outs() As TextBox = {f.txtC1_CompsTRerrInput_0, f.txtC1_CompsTRerrInput_1, f.txtC1_CompsTRerrInput_2, f.txtC1_CompsTRerrInput_3, f.txtC1_CompsTRerrInput_4}
+                Dim typed() As Double = {0.02, 0.01, 0, -0.03, -0.05}
+                Dim enter = Sub()
+                                For i As Integer = 0 To 4
+                                    trErr(i).Text = typed(i).ToString
+                                Next
+                            End Sub
+                f.txtRadiator_Kq60.Text = "850"
+                f.txtRadiator_EXP.Text = "1.25"
+                f.txtRadiator_Kc1.Text = "1.5"
 
-            ' NORMALIZED_1: the radio loads the mode's default TRerr, the button scales the typed ones
-            f.rdbC1Comp_Normalized.Checked = True
-            Assert.Equal(CDeviceJUST868.E_C1CompMode.NORMALIZED_1, f.InstallationInfo.C1comp_TRcorrMode)
-            Assert.Equal(0.018F.ToString, f.txtC1_CompsTRerr_0.Text)
-            enter()
-            f.buttComputeC1Comps.PerformClick()
-            Dim factor As Double = 850 * (50 / 60) ^ 1.25 * (1 - (1 / 1.5) ^ (1 / 1.25))
-            For i As Integer = 0 To 4
-                Assert.Equal((typed(i) * factor).ToString("0.000"), outs(i).Text)
-            Next
-            Assert.Equal((-9.374).ToString("0.000"), outs(4).Text)   ' -0.05 * 187.479, worked out by hand
+                ' NORMALIZED_1: the radio loads the mode's default TRerr, the button scales the typed ones
+                f.rdbC1Comp_Normalized.Checked = True
+                Assert.Equal(CDeviceJUST868.E_C1CompMode.NORMALIZED_1, f.InstallationInfo.C1comp_TRcorrMode)
+                Assert.Equal(0.018F.ToString, f.txtC1_CompsTRerr_0.Text)
+                enter()
+                f.buttComputeC1Comps.PerformClick()
+                Dim factor As Double = 850 * (50 / 60) ^ 1.25 * (1 - (1 / 1.5) ^ (1 / 1.25))
+                For i As Integer = 0 To 4
+                    Assert.Equal((typed(i) * factor).ToString("0.000"), outs(i).Text)
+                Next
+                Assert.Equal((-9.374).ToString("0.000"), outs(4).Text)   ' -0.05 * 187.479, worked out by hand
 
-            ' ABSOLUTE_HLK: the typed values are copied
-            f.rdbC1Comp_AbsoluteHLK.Checked = True
-            Assert.Equal(CDeviceJUST868.E_C1CompMode.ABSOLUTE_HLK, f.InstallationInfo.C1comp_TRcorrMode)
-            enter()
-            f.buttComputeC1Comps.PerformClick()
-            For i As Integer = 0 To 4
-                Assert.Equal(typed(i).ToString("0.00"), outs(i).Text)
-            Next
+                ' ABSOLUTE_HLK: the typed values are copied
+                f.rdbC1Comp_AbsoluteHLK.Checked = True
+                Assert.Equal(CDeviceJUST868.E_C1CompMode.ABSOLUTE_HLK, f.InstallationInfo.C1comp_TRcorrMode)
+                enter()
+                f.buttComputeC1Comps.PerformClick()
+                For i As Integer = 0 To 4
+                    Assert.Equal(typed(i).ToString("0.00"), outs(i).Text)
+                Next
 
-            ' NONE: zeros whatever the panel holds
-            f.rdbC1Comp_None.Checked = True
-            Assert.Equal(CDeviceJUST868.E_C1CompMode.NONE, f.InstallationInfo.C1comp_TRcorrMode)
-            enter()
-            f.buttComputeC1Comps.PerformClick()
-            For i As Integer = 0 To 4
-                Assert.Equal(0.0F.ToString, outs(i).Text)
-            Next
-            Assert.Empty(d.Messages)
-            f.Close()
-            f.Dispose()
-        End Using
+                ' NONE: zeros whatever the panel holds
+                f.rdbC1Comp_None.Checked = True
+                Assert.Equal(CDeviceJUST868.E_C1CompMode.NONE, f.InstallationInfo.C1comp_TRcorrMode)
+                enter()
+                f.buttComputeC1Comps.PerformClick()
+                For i As Integer = 0 To 4
+                    Assert.Equal(0.0F.ToString, outs(i).Text)
+                Next
+                Assert.Empty(d.Messages)
+                f.Close()
+                f.Dispose()
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 
     ' Job 14 refusals: a radiator value or a TRerr that is not a number is named, and the outputs keep their text.

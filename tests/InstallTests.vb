@@ -281,7 +281,8 @@ Public Class InstallTests
             Tuple.Create(Of Action(Of frmJUST868_ManageInstall), String)(Sub(x) x.txtInstallerCode.Text = "IN7", "Codice Installatore non valida"),
             Tuple.Create(Of Action(Of frmJUST868_ManageInstall), String)(Sub(x) x.txtRadiator_EXP.Text = "2.5", "Exp ha un valore fuori limite"),
             Tuple.Create(Of Action(Of frmJUST868_ManageInstall), String)(Sub(x) x.txtRadiator_Kq60.Text = "", "Kq non è un valore valido"),
-            Tuple.Create(Of Action(Of frmJUST868_ManageInstall), String)(Sub(x) x.txtBuildingPassword.Text = "B7C", "Password Non Valido")}
+            Tuple.Create(Of Action(Of frmJUST868_ManageInstall), String)(Sub(x) x.txtBuildingPassword.Text = "B7C", "Password Non Valido"),
+            Tuple.Create(Of Action(Of frmJUST868_ManageInstall), String)(Sub(x) x.cboInterfaceList.SelectedIndex = -1, "Selezionare una Interfaccia")}
         For Each c In cases
             Using d As New DialogAnswerer
                 Dim f = RunInstall(d, 0, "00050001", "", c.Item1)

@@ -226,6 +226,13 @@ Public Class ProductionTests
         Assert.True(c.GetDeviceDescriptor(RS.RS232, model, fw, board, code, sn, t, err))
         Assert.Equal(CSeCommons.CDevice.GetModelNameFromDTF(1, 1, 4, CSeCommons.CDevice.brand.NotSet), model)
         Assert.Equal("SW10Z101_B__", code)
+
+        ' A firmware code over 12 characters is refused, and the radio port opened for it is closed again.
+        Using d As New DialogAnswerer
+            Assert.False(c.WriteDeviceDescriptor(RS.WSL868, 1, 1, 4, "SW10Z101_B___X", t, err))
+            Assert.Equal({"FW Code troppo lungo"}, d.Messages.ToArray)
+        End Using
+        Assert.False(c.WSL868Connection.IsConnetted)
     End Sub
 
     ' ---- CDeviceJUST868 calls made only by the larger program
@@ -279,6 +286,9 @@ Public Class ProductionTests
         Assert.Equal("00012345", back.stDeviceDescriptor.SerialNumber.Trim)
         Assert.Equal(info.stConfiguration.au8Buffer, back.stConfiguration.au8Buffer)
         Assert.Contains("00012345", File.ReadAllText(txt))
+        ' Without the debug download, the user failures are not reported again as debug failures.
+        Assert.Null(info.stDebugFailure.stFailures)
+        Assert.DoesNotContain("Debug Failures", File.ReadAllText(txt))
         Directory.Delete(folder, True)
     End Sub
 

@@ -82,7 +82,7 @@ Public Class ReadViewsTests
     Public Sub Job4_status_view_shows_report_and_failures_of_the_read()
         Using d As New DialogAnswerer
             Dim f = ReadDevice(d, "00012345", "A1B2", True)
-            Dim report As String = Nothing, title As String = Nothing, debugShown As Boolean
+            Dim report As String = Nothing, title As String = Nothing, debugShown As Boolean, debugRows As Integer
             Dim rows As New List(Of DataGridViewRow)
             d.OnDialog = Sub(v)
                              Dim s = DirectCast(v, frmJUST868_showStatus)
@@ -90,6 +90,7 @@ Public Class ReadViewsTests
                              title = s.lblDeviceSerialNumber.Text & " " & s.lblDeviceFirmwareVersion.Text & " " & s.lblDeviceFTM_Model.Text
                              rows.AddRange(s.dgwUserFailures.Rows.Cast(Of DataGridViewRow))
                              debugShown = Not s.splitFailure.Panel2Collapsed
+                             debugRows = s.dgvDebugFailure.Rows.Count
                              v.Close()
                          End Sub
             ClickLink(f.lblShowStatus)
@@ -108,7 +109,23 @@ Public Class ReadViewsTests
                          rows.Select(Function(r) CStr(r.Cells("Failure Code").Value) & " " & CDate(r.Cells("Date").Value).ToString("yyyy-MM-dd HH:mm:ss")).ToArray)
             Assert.All(rows, Sub(r) Assert.Equal(Drawing.Color.Red, r.DefaultCellStyle.ForeColor))
             Assert.True(debugShown)
+            ' The debug log was not downloaded: the user failures are not repeated in its grid.
+            Assert.Equal(0, debugRows)
             f.Close()
+        End Using
+    End Sub
+
+    ' Job 4: a failure whose time stamp is not a date is still listed, without a date.
+    <Fact>
+    Public Sub Job4_status_failure_grid_keeps_a_failure_whose_date_cannot_be_read()
+        Dim log(1) As CDevice.t_FAILURE
+        log(0).ErrorCode = 4
+        log(0).stTime = SEUTILS.CUtils.ConvertDateToTimestamp(New Date(2026, 3, 5, 10, 0, 0))
+        log(1).ErrorCode = 1    ' all-zero time stamp: month 0
+        Using s As New frmJUST868_showStatus(Nothing, False, False, Nothing)
+            Dim dt As Data.DataTable = Nothing
+            Assert.True(s.ShowFailures(Nothing, New CDeviceJUST868.t_JUST868_Failures With {.stFailures = log}, s.dgwUserFailures, dt))
+            Assert.Equal({"0x0004", "0x0001"}, dt.Rows.Cast(Of Data.DataRow).Select(Function(r) CStr(r("Failure Code"))).ToArray)
         End Using
     End Sub
 
