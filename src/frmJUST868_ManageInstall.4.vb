@@ -180,16 +180,16 @@ Partial Public Class frmJUST868_ManageInstall
 
         Try
 
-            Using StreamIn2254 As FileStream = File.Open(filename, FileMode.Open)
+            Using StreamIn As FileStream = File.Open(filename, FileMode.Open)
                 Dim serial As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
 
                 If Not File.Exists(filename) Then
                     Return False
                 End If
 
-                stDeviceInstallInfo = serial.Deserialize(StreamIn2254)
+                stDeviceInstallInfo = serial.Deserialize(StreamIn)
 
-                StreamIn2254.Close()
+                StreamIn.Close()
             End Using
 
             Return True

@@ -240,32 +240,32 @@ Partial Public Class frmJUST868_ManageInstall
   End Function
 
   Private Function CheckFields_DatiRadio(ByRef stInstallDeviceInfo As t_JUST868_INSTALLATION) As Boolean
-    Dim vNewValue202 As Byte
-    Dim vNewValue214 As UInt16
+    Dim u8NewValue As Byte
+    Dim u16NewValue As UInt16
     Dim oCUtils As New CUtils()
 
     ' Set before any check, so the expected model changes even when validation later fails.
     ' Earlier fields of stInputInfo are also already written when a later field fails.
     Me.ExpectedDeviceModel = cboExpectedDeviceModel.SelectedItem()
 
-    If (CUtils.ConvertStringToByteValue(Me.txtWrite_Radio_CH.Text, vNewValue202) = False) Then
+    If (CUtils.ConvertStringToByteValue(Me.txtWrite_Radio_CH.Text, u8NewValue) = False) Then
       ConsoleMessage(ml_string(1277, "Channel is an invalid value"), True, lblStatus, False, Nothing)
       Return False
     End If
-    If (CDevice868.IsAllowedRadioChannel(vNewValue202) = False) Then
+    If (CDevice868.IsAllowedRadioChannel(u8NewValue) = False) Then
       ConsoleMessage(ml_string(1278, "Channel is an allowed value"), True, lblStatus, False, Nothing)
       Return False
     Else
-      stInstallDeviceInfo.stInputInfo.RADIO1_CH = vNewValue202
+      stInstallDeviceInfo.stInputInfo.RADIO1_CH = u8NewValue
     End If
 
-    If (CUtils.ConvertStringToByteValue(Me.txtWrite_Radio_NA.Text, vNewValue202) = False) Then
+    If (CUtils.ConvertStringToByteValue(Me.txtWrite_Radio_NA.Text, u8NewValue) = False) Then
       ConsoleMessage(ml_string(1279, "Network Address is an invalid value"), True, lblStatus, False, Nothing)
       Return False
     End If
     ' In debug mode the operator may keep a disallowed network address by answering Yes, while No
     ' and Cancel both abort. Outside debug mode it always aborts.
-    If (CDevice868.IsAllowedRadioAddress(vNewValue202) = False) Then
+    If (CDevice868.IsAllowedRadioAddress(u8NewValue) = False) Then
       ConsoleMessage(ml_string(1280, "Network Address is an allowed value"), True, lblStatus, False, Nothing)
       If (g_MODE_DEBUG = True) Then
         If (MessageBox.Show(ml_string(1281, "Selected a Reserved Network Address, Continue anyway?"), ml_string(392, "Configurazione Radio"), MessageBoxButtons.YesNoCancel) = Windows.Forms.DialogResult.Yes) Then
@@ -278,17 +278,17 @@ Partial Public Class frmJUST868_ManageInstall
       End If
     End If
     ' Reached both for an allowed address and for the debug override.
-    stInstallDeviceInfo.stInputInfo.RADIO1_NA = vNewValue202
+    stInstallDeviceInfo.stInputInfo.RADIO1_NA = u8NewValue
 
-    If (CUtils.ConvertStringToByteValue(Me.txtWrite_Radio_PL.Text, vNewValue202) = False) Then
+    If (CUtils.ConvertStringToByteValue(Me.txtWrite_Radio_PL.Text, u8NewValue) = False) Then
       ConsoleMessage(ml_string(1282, "Power Level is an invalid value"), True, lblStatus, False, Nothing)
       Return False
     End If
-    If (CDevice868.IsAllowedRadioPowerLevel(vNewValue202) = False) Then
+    If (CDevice868.IsAllowedRadioPowerLevel(u8NewValue) = False) Then
       ConsoleMessage(ml_string(1283, "Power Level is an allowed value"), True, lblStatus, False, Nothing)
       Return False
     Else
-      stInstallDeviceInfo.stInputInfo.RADIO1_PWR = vNewValue202
+      stInstallDeviceInfo.stInputInfo.RADIO1_PWR = u8NewValue
     End If
 
     stInstallDeviceInfo.stInputInfo.boActivateTamperProtection = Me.chkActivateTamperProtection.Checked
@@ -311,16 +311,16 @@ Partial Public Class frmJUST868_ManageInstall
 
     ' The device address is parsed as a 16-bit value, unlike the byte-sized channel, network
     ' address and power level.
-    If (CUtils.ConvertString2Uint16(Me.txtWrite_Radio_ID.Text, vNewValue214) = False) Then
+    If (CUtils.ConvertString2Uint16(Me.txtWrite_Radio_ID.Text, u16NewValue) = False) Then
       MessageBox.Show(ml_string(1285, "Device Address is not valid"), m_ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
       Return False
     End If
 
-    If (CDevice868.IsAllowedRadioMyAddress(vNewValue214) = False) Then
+    If (CDevice868.IsAllowedRadioMyAddress(u16NewValue) = False) Then
       ConsoleMessage(ml_string(1286, "My Address is not an allowed value"), True, lblStatus, False, Nothing)
       Return False
     Else
-      stInstallDeviceInfo.stInputInfo.RADIO1_MY = vNewValue214
+      stInstallDeviceInfo.stInputInfo.RADIO1_MY = u16NewValue
     End If
 
     Return True
