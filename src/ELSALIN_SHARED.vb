@@ -1,4 +1,4 @@
-' ELSALIN's own shared definitions (absent from the sources): the outcomes of a read procedure that CDeviceJUST868.20.vb reports.
+' ELSALIN's own shared definitions (absent from the sources): the outcomes of a read procedure that CDeviceJUST868.AdvancedReading.vb reports.
 Module ELSALIN_SHARED
 
     Enum e_GIUSTO_READ_PROCEDURE

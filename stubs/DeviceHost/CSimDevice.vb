@@ -449,7 +449,7 @@ Namespace DeviceHost
             Return b
         End Function
 
-        ' TM 0x50 (45 bytes), parsed by ConvertJUST686ByteArrayToGetMeasureStatus (CDeviceJUST868.3.vb).
+        ' TM 0x50 (45 bytes), parsed by ConvertJUST686ByteArrayToGetMeasureStatus (CDeviceJUST868.StatusResetErase.vb).
         Private Function MeteringStatus() As List(Of Byte)
             Dim b As New List(Of Byte)
             PutString(b, SerialNumber, 8)
@@ -469,7 +469,7 @@ Namespace DeviceHost
             Return b
         End Function
 
-        ' TM 0x51 (44 bytes), parsed by ConvertJUST868ByteArrayToGetStatus (CDeviceJUST868.3.vb).
+        ' TM 0x51 (44 bytes), parsed by ConvertJUST868ByteArrayToGetStatus (CDeviceJUST868.StatusResetErase.vb).
         Private Function Status(month As Byte, day As Byte) As List(Of Byte)
             Dim b As New List(Of Byte)
             PutString(b, SerialNumber, 8)
@@ -695,7 +695,7 @@ Namespace DeviceHost
             Return b
         End Function
 
-        ' TC 1.13 (33 bytes) -> TM 0x1D (18 bytes), parsed by ConvertByteArray2ProductTestTM (CDeviceJUST868.6.vb).
+        ' TC 1.13 (33 bytes) -> TM 0x1D (18 bytes), parsed by ConvertByteArray2ProductTestTM (CDeviceJUST868.ProductionTestReformatWriterFW0002.vb).
         Private Function ProductionTest(p As Byte()) As List(Of Byte)
             If p.Length < 29 Then Return Nothing
             If p(0) = 1 Then
