@@ -29,7 +29,6 @@ Partial Public Class frmJUST868_ManageRead
         Dim SwVersion As UShort
         Dim stHdrResponse As CSeCommons.CTMTC.t_TM_HEADER_INFO
         Dim i32ErrorCode As Integer
-        Dim boWasFailureRealigned As Boolean = False
         Dim enTmTcError As CTMTC.e_TMTC_ERRORCODES = Nothing
 
         Dim stringModName As String = MLString.ml_string(1721, "GIUSTO - Leggi Dispositivo")
