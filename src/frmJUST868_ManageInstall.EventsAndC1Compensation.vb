@@ -82,8 +82,6 @@ Partial Public Class frmJUST868_ManageInstall
                 '' Serializzazione negli stream
                 formatter.Serialize(f, stDeviceInstallInfo)
 
-                '' Chiudo gli stream
-                f.Close()
             End Using
 
 			' Reached only after the whole structure was serialized and the stream closed. Any

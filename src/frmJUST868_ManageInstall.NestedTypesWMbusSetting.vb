@@ -133,8 +133,7 @@ Partial Public Class frmJUST868_ManageInstall
         Dim zerohours As Integer
         zeroday = 0
         zerohours = 0
-        Dim bDefaultsApplied As Boolean = False
-        Dim au8PrevKey As Byte() = Nothing
+        Dim stPrev100N2 As CDeviceJUST868.t_GIUSTO_100N2 = m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2
 
 
         ' Defaults are written only when all seven schedule fields are zero. A single nonzero
@@ -158,8 +157,6 @@ Partial Public Class frmJUST868_ManageInstall
             m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.u8WMBUSactWeeksOfMonth = 15
             m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.u16WMBUSactMonthsOfYear = 4095
             ' The key is replaced together with the schedule, even if it already held a value.
-            bDefaultsApplied = True
-            au8PrevKey = m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.kau8_WMBUSAESKey
             m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.kau8_WMBUSAESKey = {255, 255, 255, 255, 255, 255, 255, 255, 255, 255, 255, 255, 255, 255, 255, 255}
 
         End If
@@ -174,15 +171,8 @@ Partial Public Class frmJUST868_ManageInstall
             dlgWmbusSettings.HidePnlHour()
             If dlgWmbusSettings.ShowDialog = Windows.Forms.DialogResult.OK Then
                 m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2 = dlgWmbusSettings.GetStInfoInstall
-            ElseIf bDefaultsApplied Then
-                m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.u8WMBUSWorkMode = 0
-                m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.u8WMBUSstartHour = 0
-                m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.u8WMBUSendHour = 0
-                m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.u8WMBUSTxSecDelay = 0
-                m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.u8WMBUSactDaysOfWeek = 0
-                m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.u8WMBUSactWeeksOfMonth = 0
-                m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.u16WMBUSactMonthsOfYear = 0
-                m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2.kau8_WMBUSAESKey = au8PrevKey
+            Else
+                m_stDeviceInstallInfo.stInputInfo.GIUSTO_100N2 = stPrev100N2
             End If
         End Using
 

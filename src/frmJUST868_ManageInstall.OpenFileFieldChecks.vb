@@ -189,7 +189,6 @@ Partial Public Class frmJUST868_ManageInstall
 
                 stDeviceInstallInfo = serial.Deserialize(StreamIn)
 
-                StreamIn.Close()
             End Using
 
             Return True
