@@ -1851,6 +1851,7 @@ Public Class frm100R_RemoveFailures
         Try
             Using fileS As System.IO.FileStream = System.IO.File.Open(filename, IO.FileMode.Open)
                 Dim binary As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                binary.Binder = New CSavedStructureBinder(GetType(CDeviceJUST868.t_JUST868_INFO_READ))
 
                 If Not IO.File.Exists(filename) Then
                     Return False

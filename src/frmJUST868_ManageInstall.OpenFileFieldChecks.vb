@@ -182,6 +182,7 @@ Partial Public Class frmJUST868_ManageInstall
 
             Using StreamIn As FileStream = File.Open(filename, FileMode.Open)
                 Dim serial As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                serial.Binder = New CSavedStructureBinder(GetType(CDeviceJUST868.t_JUST868_INSTALLATION))
 
                 If Not File.Exists(filename) Then
                     Return False

@@ -309,6 +309,7 @@ Partial Public Class frmJUST868_ManageRead
         Try
             Using ReadFileStream As FileStream = File.Open(filename, FileMode.Open)
                 Dim BinaryFrmtR As New BinaryFormatter
+                BinaryFrmtR.Binder = New CSavedStructureBinder(GetType(CDeviceJUST868.t_JUST868_INFO_READ))
 
                 If Not File.Exists(filename) Then
                     Return False

@@ -448,6 +448,12 @@ Public Class InstallTests
             Assert.Equal("Bagno", f.InstallationInfo.RTU_IDENT)
             f.Dispose()
             Assert.Empty(d.Messages)
+
+            ' A file that holds another type is refused before anything of it is built.
+            f = NewInstallForm()
+            Assert.False(f.OpenFile(CNotASavedStructure.WriteFile("gInst")))
+            Assert.False(CNotASavedStructure.Built)
+            f.Dispose()
         End Using
     End Sub
 End Class

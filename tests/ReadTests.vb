@@ -300,6 +300,9 @@ Public Class ReadTests
             Assert.True(f.pcbFailurePresent.Visible)
             Assert.True(f.lblShowStatus.Visible AndAlso f.lblShowMeasure.Visible)
             Assert.Equal("00012345", f.ReadInfo.stDeviceDescriptor.SerialNumber)
+            ' A file that holds another type is refused before anything of it is built.
+            Assert.False(f.OpenFile(CNotASavedStructure.WriteFile("gRd")))
+            Assert.False(CNotASavedStructure.Built)
             f.Close()
         End Using
 

@@ -197,6 +197,9 @@ Public Class RemoveFailuresTests
             f.buttExecute.PerformClick()
             Assert.True(f.GetStatus, d.AllText)
             Assert.Equal("00060001", f.SerialNumber.Trim)
+            ' A file that holds another type is refused before anything of it is built.
+            Assert.False(f.OpenFile(CNotASavedStructure.WriteFile("gRd")))
+            Assert.False(CNotASavedStructure.Built)
             f.Close()
             f.Dispose()
         End Using

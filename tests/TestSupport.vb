@@ -65,3 +65,26 @@ Public Class DialogAnswerer
         Next
     End Sub
 End Class
+
+''' <summary>
+''' A type that no saved file of the program holds: Built notes that a BinaryFormatter made one.
+''' </summary>
+<Serializable>
+Public Class CNotASavedStructure
+    Public Shared Built As Boolean
+
+    <Runtime.Serialization.OnDeserialized>
+    Private Sub OnBuilt(context As Runtime.Serialization.StreamingContext)
+        Built = True
+    End Sub
+
+    ''' <summary>A file with the given extension that holds one of these, in place of a saved structure.</summary>
+    Public Shared Function WriteFile(extension As String) As String
+        Built = False
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "other_type." & extension)
+        Using s As IO.Stream = IO.File.Create(path)
+            Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(s, New CNotASavedStructure)
+        End Using
+        Return path
+    End Function
+End Class
