@@ -56,7 +56,7 @@ Partial Public Class CDeviceJUST868
 
             ' Worked example: offset 100 with 40 bytes gives word 50. The loop runs at words 50
             ' and 66, sending 32 bytes and then the remaining 8.
-            For u16StartAddr = StartByteAddr To StartByteAddr + CInt(au8WrDataPacket.Length / 2) Step u16HalfBlockSize
+            For u16StartAddr = StartByteAddr To StartByteAddr + (au8WrDataPacket.Length - 1) \ 2 Step u16HalfBlockSize
                 'compute block size and position pointer for writing (data filed of Data1 of WriteConfiguration)
                 If (u16lastWrCounter < BlockSize) Then BlockSize = u16lastWrCounter
                 ' BlockSize only shrinks on the last block, to whatever remains of the packet.

@@ -219,6 +219,17 @@ Public Class InstallTests
         Dim r As New CReadBack(1, "00060001", "")
         Assert.Equal("Bagno", r.Config.RTU_IDENT.Trim)
         Assert.Equal(1.25F, r.Config.EXP, 3)
+        ' 32 bytes of its table written back go in one TC 13.1, with no empty one after it.
+        Dim link As New CInterfaces(False, False, "TORLATRA", False)
+        Dim ports As New CInterfaces.t_INTERFACE_PORT_LIST
+        CInterfaces.RefreshConnectionsPannel(False, CInterfaces.t_INTERFACE_PORT.NONE, CInterfaces.t_INTERFACE_PORT.COMMAND_INTERFACE_AUTO, ports, Nothing, "")
+        Assert.True(link.Execute_OpenConnection(ports.PortList(1), True, True))
+        Dim dev As New CDeviceJUST868 With {.SetCurrentInterface = link}
+        Dim sent As Integer
+        AddHandler link.ExecutedNewTC, Sub(n) sent += 1
+        Assert.True(dev.JUST868_WriteConfigurationTable(r.ConfigStart, r.Table.Skip(r.ConfigStart).Take(32).ToArray))
+        Assert.Equal(1, sent)
+        link.CloseConnection()
         r = New CReadBack(0, "00040001", "B7C9")
         Assert.Equal("IN07", r.Config.CODICE_INST)
         Assert.Equal(850.0F, r.Config.Kq60, 1)
