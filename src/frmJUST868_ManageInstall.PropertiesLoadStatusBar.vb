@@ -481,15 +481,14 @@ Partial Public Class frmJUST868_ManageInstall
     Private Sub frmManagerJUST_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' Both handlers are detached so that filling the combo and resetting the checkbox below do
-        ' not fire them. They are re-attached at the end even if setup throws, because the Catch
-        ' swallows the exception.
+        ' not fire them. They are re-attached at the end when setup succeeds.
         RemoveHandler cboExpectedDeviceModel.SelectedIndexChanged, AddressOf cboExpectedDeviceModel_SelectedIndexChanged
         RemoveHandler chkEnableSpontaneousTrasmission.CheckedChanged, AddressOf chkEnableSpontaneousTrasmission_CheckedChanged
 
         chkEnableSpontaneousTrasmission.Checked = False
         pnlSpontaneousTrasmission.Enabled = False
-        ' Every exception during setup is swallowed, and only the cursor is reset. The automatic
-        ' install below still runs.
+        ' An exception during setup is shown, and the form stays open without the automatic
+        ' install.
         Try
 
             Me.Cursor = Cursors.WaitCursor
@@ -630,6 +629,8 @@ Partial Public Class frmJUST868_ManageInstall
         Catch ex As Exception
 
             Me.Cursor = Cursors.Default
+            g_CTraceLog.TraceException(ex, True)
+            Exit Sub
 
         End Try
 

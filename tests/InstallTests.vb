@@ -307,6 +307,20 @@ Public Class InstallTests
                 f.Close()
             End Using
         Next
+
+        ' A setup step that fails at load (the data folder lies under a file) is shown, and no automatic install starts.
+        Dim blocker As String = IO.Path.GetTempFileName()
+        Using d As New DialogAnswerer
+            Dim f = NewInstallForm()
+            Assert.ThrowsAny(Of Exception)(Sub() f.DefaultDataFolder = IO.Path.Combine(blocker, "data"))
+            f.ExecuteAutomaticInstall = True
+            d.Ignore(f)
+            f.Show()
+            Assert.Equal(1, d.Messages.Count)
+            Assert.Equal(Date.MinValue, f.AllInstallationInfo.daExecutionDate)
+            f.Close()
+        End Using
+        IO.File.Delete(blocker)
     End Sub
     ' Job 11, as the menu's super-user button opens it (minimal red panel; the wake-up data set by the caller): the
     ' operator confirms, the config and measure tables are erased, and the device reads as not parametrized.
