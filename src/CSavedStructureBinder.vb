@@ -18,8 +18,10 @@ Public Class CSavedStructureBinder
     End Function
 
     Private Sub AddType(ByVal t As Type)
-        If t.FullName Is Nothing OrElse m_AllowedTypes.ContainsKey(NameWithoutVersion(t.FullName)) Then Return
-        m_AllowedTypes.Add(NameWithoutVersion(t.FullName), t)
+        If t.FullName Is Nothing Then Return
+        Dim name As String = NameWithoutVersion(t.FullName)
+        If m_AllowedTypes.ContainsKey(name) Then Return
+        m_AllowedTypes.Add(name, t)
         If t.IsArray Then AddType(t.GetElementType())
         For Each argument As Type In t.GetGenericArguments()
             AddType(argument)
